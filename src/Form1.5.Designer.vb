@@ -1,0 +1,55 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents tbxAmpInternalResponse As System.Windows.Forms.TextBox
+    Friend WithEvents gbxInternal As System.Windows.Forms.GroupBox
+    Friend WithEvents tbxAmpSetModel As System.Windows.Forms.TextBox
+    Friend WithEvents tbxAmpSetMnuf As System.Windows.Forms.TextBox
+    Friend WithEvents btnAmpSetModel As System.Windows.Forms.Button
+    Friend WithEvents btnAmpSetManuf As System.Windows.Forms.Button
+    Friend WithEvents nudAmpSerialNumber As System.Windows.Forms.NumericUpDown
+    Friend WithEvents btnAmpClearTime As System.Windows.Forms.Button
+    Friend WithEvents btnAmpSetSN As System.Windows.Forms.Button
+    Friend WithEvents btnAmpLockedGet As System.Windows.Forms.Button
+    Friend WithEvents btnAmpUnlock As System.Windows.Forms.Button
+    Friend WithEvents btnAmpLock As System.Windows.Forms.Button
+    Friend WithEvents cbxAmpLocked As System.Windows.Forms.CheckBox
+    Friend WithEvents tabAmpPanel As System.Windows.Forms.TabPage
+    Friend WithEvents pbxAmpDisplay As System.Windows.Forms.PictureBox
+    Friend WithEvents btnAmpPanel4 As System.Windows.Forms.Button
+    Friend WithEvents btnAmpPanel3 As System.Windows.Forms.Button
+    Friend WithEvents btnAmpPanel2 As System.Windows.Forms.Button
+    Friend WithEvents btnAmpPanel1 As System.Windows.Forms.Button
+    Friend WithEvents pbxAmpButton As System.Windows.Forms.PictureBox
+    Friend WithEvents pbxAmpLocalLockout As System.Windows.Forms.PictureBox
+    Friend WithEvents pbxAmpFault As System.Windows.Forms.PictureBox
+    Friend WithEvents Label34 As System.Windows.Forms.Label
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents lblAmpInterlock As System.Windows.Forms.Label
+    Friend WithEvents pbxAmpInterlock As System.Windows.Forms.PictureBox
+    Friend WithEvents tbxAmpManualCustom As System.Windows.Forms.TextBox
+    Friend WithEvents btnAmpManualCustom As System.Windows.Forms.Button
+    Friend WithEvents cbxAmpAutoErrorBehaviour As System.Windows.Forms.CheckBox
+    Friend WithEvents btnAmpStandby2 As System.Windows.Forms.Button
+    Friend WithEvents btnMeterCheck As System.Windows.Forms.Button
+    Friend WithEvents btnMeterLogBrowse As System.Windows.Forms.Button
+    Friend WithEvents btnAmpDemoCheck As System.Windows.Forms.Button
+    Friend WithEvents btnAmpDemoOn As System.Windows.Forms.Button
+    Friend WithEvents btnAmpDemoOff As System.Windows.Forms.Button
+    Friend WithEvents btnAmpClearTemp As System.Windows.Forms.Button
+    Friend WithEvents tabAmpUpdate As System.Windows.Forms.TabPage
+    Friend WithEvents btnAmpBootload As System.Windows.Forms.Button
+    Friend WithEvents btnAmpUpdateOpenHexfile As System.Windows.Forms.Button
+    Friend WithEvents btnAmpUpdateStopBootload As System.Windows.Forms.Button
+    Friend WithEvents lbxAmpUpdateListbox As System.Windows.Forms.ListBox
+    Friend WithEvents progbarAmpUpdate As System.Windows.Forms.ProgressBar
+    Friend WithEvents btnAmpUpdateReset As System.Windows.Forms.Button
+    Friend WithEvents btnAmpUpdateErase As System.Windows.Forms.Button
+    Friend WithEvents btnAmpUpdateProgram As System.Windows.Forms.Button
+    Friend WithEvents cbxAmpStartupState As System.Windows.Forms.CheckBox
+    Friend WithEvents btnAmpStartupStateGet As System.Windows.Forms.Button
+    Friend WithEvents tabAmpCalibrate As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox8 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnAmpSetScaleFwd As System.Windows.Forms.Button
+    Friend WithEvents nudAmpCooltime As System.Windows.Forms.NumericUpDown
+End Class

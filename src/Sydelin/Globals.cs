@@ -1,0 +1,7 @@
+namespace Sydelin
+{
+    public static class Globals
+    {
+        public static bool DebugOn = true;
+    }
+}
