@@ -207,7 +207,6 @@ Partial Public Class Form1
 
         panelink.Dispose()
         paneltxtfmt.Dispose()
-        paneltxtcol.Dispose()
         paneltxtpen.Dispose()
     End Sub
 #End Region ' FormDispose

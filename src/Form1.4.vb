@@ -93,7 +93,7 @@ Partial Public Class Form1
         lbxSigDevice.Items.Clear()
         lbxMeterDevice.Items.Clear()
 
-        checkBaseLoad = amp.Enumerate
+        checkBaseLoad = amp.Enumerate.ToArray()
         If checkBaseLoad IsNot Nothing Then
             For Each resource As String In checkBaseLoad
                 ' Null entries from the enumeration are skipped.
@@ -269,7 +269,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub AmpWaitSRQ(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub AmpWaitSRQ(ByVal sender As Object, ByVal e As EventArgs) Handles cbxAmpWaitSRQ.CheckedChanged
         amp.WaitSRQ = cbxAmpWaitSRQ.Checked
         If cbxAmpWaitSRQ.Checked Then
             amp.SerialPollEnable(True)

@@ -79,7 +79,7 @@ Partial Public Class Form1
             autoQueries.Add(New Query(tbxAmpCustomAuto, tbxAmpCustomAutoQuery))
             respstring = amp.Type
             Select Case respstring
-                Case Is <> "Not Connected"
+                Case Is <> "Error: Not Connected"
                     If respstring.Split(","c)(1).Contains("GSI") Then
                         autoQueries.Add(New Query(pbxAmpStatusPicture, "F_STATE?", led_current))
                         autoQueries.Add(New Query(pbxAmpStatusPicture, "F_TRIP?", led_latches))

@@ -774,7 +774,7 @@ namespace AmplifierControl {
         private void FrontPanelLeds_Init()
         {
             {
-                ref var withBlock = ref pbxAmpInterlock;
+                var withBlock = pbxAmpInterlock;
 
                 int offset = 1;
                 led_bound = new Rectangle(offset, offset, withBlock.Width - offset * 2, withBlock.Height - offset * 2);

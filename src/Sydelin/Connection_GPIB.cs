@@ -184,7 +184,7 @@ namespace Sydelin
             Cursor.Current = Cursors.Default;
 
             Debug("Enumerate done");
-            return devices;
+            return ret;
         }
 
         bool TryAdaptor(int adaptorIndex) {

@@ -98,7 +98,7 @@ namespace Sydelin
             }
         }
 
-        public byte[] QueryEx(byte[] send_data)
+        public virtual byte[] QueryEx(byte[] send_data)
         {
             byte[] d = new byte[531];
             byte[] buffer = new byte[531];
@@ -116,13 +116,57 @@ namespace Sydelin
                 return new byte[0];
             }
 
-            if (!Attached())
+            if (!PortConn.Attached())
             {
                 Lock.Leave(name);
                 Debug("QueryEx: Error: comms not connected");
                 return new byte[0];
             }
+            // Frame: 0x0F 0x0F, the data and its two's-complement checksum with 0x04/0x05/0x0F
+            // escaped by 0x05, then 0x04. More than 531 bytes throws, and the caller gets an empty array.
+            int idx = 0, value = 0, length = 0;
+            try
+            {
+                PortConn.Flush();
+                d[idx++] = 0x0F;
+                d[idx++] = 0x0F;
+                foreach (byte b in send_data)
+                {
+                    if (b == 0x04 || b == 0x05 || b == 0x0F) d[idx++] = 0x05;
+                    d[idx++] = b;
+                    value += b;
+                }
+                value = (-value) & 0xFF;
+                if (value == 0x04 || value == 0x05 || value == 0x0F) d[idx++] = 0x05;
+                d[idx++] = (byte)value;
+                d[idx++] = 0x04;
+                if (!PortConn.Write(d, 0, idx, query_timeout))
+                    throw new Exception("writing");
+
+                // 0x0F is skipped, 0x04 ends the reply and 0x05 takes the next byte as it is.
+                // The checksum byte is summed and kept, so a good reply sums to 0 and ends with it.
+                value = 0;
+                while (true)
+                {
+                    if (PortConn.Read(ref configOutputReport, 0, 1, query_timeout) == 0)
+                        throw new Exception("timeout");
+                    if (configOutputReport[0] == 0x0F) continue;
+                    if (configOutputReport[0] == 0x04) break;
+                    if (configOutputReport[0] == 0x05 && PortConn.Read(ref configOutputReport, 0, 1, query_timeout) == 0)
+                        throw new Exception("timeout");
+                    buffer[length++] = configOutputReport[0];
+                    value += configOutputReport[0];
+                }
+                if ((value & 0xFF) != 0)
+                    throw new Exception("bad checksum");
+            }
+            catch (Exception ex)
+            {
+                Debug("QueryEx: Error: " + ex.Message);
+                length = 0;
+            }
             Lock.Leave(name);
+            Array.Resize(ref buffer, length);
             return buffer;
         }
 

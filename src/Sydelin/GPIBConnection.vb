@@ -63,12 +63,12 @@ Public Class GPIBConnection
 
     'Look for connected devices.  Should return a list of devices in the form
     ' GPIB.1.address
-    Public Function Enumerate() As String() Implements Connection.Enumerate
+    Public Function Enumerate() As List(Of String) Implements Connection.Enumerate
         Dim count As Integer
 
-        ' Starts as an empty array, returned unchanged when the lock cannot be taken or no board
+        ' Starts as an empty list, returned unchanged when the lock cannot be taken or no board
         ' responds.
-        Enumerate = New String(-1) {}
+        Enumerate = New List(Of String)
 
         Debug("Enumerate:")
 
@@ -105,22 +105,18 @@ Public Class GPIBConnection
                     testboard.TerminateReadOnEndOfString = True
 
                     'we found a board (index i)
-                    ReDim Preserve Enumerate(count)
                     ' The board entry is added before listeners are searched, so a board with no
                     ' listeners still appears as GPIB.n. Example: board 0 with listeners at 3 and
                     ' 9 gives GPIB.0, GPIB.0.3, GPIB.0.9.
-                    Enumerate(count) = "GPIB." + i.ToString
+                    Enumerate.Add("GPIB." + i.ToString)
                     count += 1
                     Debug("Enumerate: found board: " + i.ToString)
 
                     'look for listeners
                     Dim list As AddressCollection = testboard.FindListeners()
                     If list.Count > 0 Then
-                        ' Grows the array by list.Count in one step; the loop then fills indices
-                        ' count to count + list.Count - 1.
-                        ReDim Preserve Enumerate(count + list.Count - 1)
                         For Each addr As Address In list
-                            Enumerate(count) = "GPIB." + i.ToString + "." + addr.PrimaryAddress.ToString
+                            Enumerate.Add("GPIB." + i.ToString + "." + addr.PrimaryAddress.ToString)
                             Debug("Enumerate: found device: " + addr.PrimaryAddress.ToString)
                             count += 1
                         Next
@@ -814,7 +810,7 @@ Public Class GPIBConnection
 
     'Tell a listener to send a service request when it has data
     '(support not currently complete!)
-    Public Sub SerialPollEnable(ByVal enabled As Boolean)
+    Public Sub SerialPollEnable(ByVal enabled As Boolean) Implements Connection.SerialPollEnable
         Dim lockflag As Boolean = False
 
         Try

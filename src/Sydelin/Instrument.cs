@@ -12,6 +12,9 @@ namespace Sydelin
     {
         public bool WaitSRQ = false;
 
+        // The error text of the last Open that failed
+        public string LastError = "";
+
         // Low-level communications with the equipment
 
         // Each communication protocol has to be introduced here:
@@ -80,6 +83,7 @@ namespace Sydelin
         {
             if (adaptorName == null)
             {
+                LastError = "Error: no adaptor chosen";
                 return ReturnCodes.S_ERROR;
             }
             else if (adaptorName.Contains(":"))
@@ -128,6 +132,7 @@ namespace Sydelin
                 }
             }
 
+            LastError = "Error: could not open " + adaptorName;
             adaptor_name = "None";
             conn = no_conn;
             return ReturnCodes.S_ERROR;

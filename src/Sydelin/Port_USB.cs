@@ -60,7 +60,7 @@ namespace Sydelin
         public override ReturnCodes Open(string deviceName)
         {
             Close();
-            HidDevice device = Devices().FirstOrDefault(d => "USB_" + d.DevicePath == deviceName);
+            HidDevice device = Devices().FirstOrDefault(d => "USB_" + d.DevicePath == deviceName.Split(':')[0]);
             if (device == null || !device.TryOpen(out stream))
             {
                 Debug("Open: Failed: " + deviceName);

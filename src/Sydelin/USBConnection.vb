@@ -281,16 +281,15 @@ founddevice:
 
 
     ''' <summary>
-    ''' Returns an empty array when no device is found, otherwise the single name "USB.0".
+    ''' Returns an empty list when no device is found, otherwise the single name "USB.0".
     ''' </summary>
-    Public Function Enumerate() As String()
+    Public Function Enumerate() As List(Of String) Implements Connection.Enumerate
         threadlock.Wait(threadtimeout)
 
-        Dim names(-1) As String
+        Dim names As New List(Of String)
         Dim counter As Integer = 0
         If CheckIfPresentAndGetUSBDevicePath() Then
-            ReDim Preserve names(counter + 1 - 1)
-            names(counter) = "USB." & counter
+            names.Add("USB." & counter)
             counter = counter + 1
         End If
         threadlock.Release()

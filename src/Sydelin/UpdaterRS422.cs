@@ -289,7 +289,7 @@ namespace Sydelin
             WorkerThread.Name = "Updater";
             WorkerThread.Start();
             deviceAttached = false;
-            conn = new Connection_RS422();
+            conn = NewConnection();
             conn.Open(port);
             deviceAttached = conn.Attached();
             if (deviceAttached)
@@ -298,9 +298,14 @@ namespace Sydelin
             }
             else
             {
+                PRINT_STATUS(THREAD_STATE.THREAD_NULL, "No device attached.");
                 DeviceRemove();
             }
             tmr_ThreadStatus.Start();
+        }
+        private protected virtual Connection_RS422 NewConnection()
+        {
+            return new Connection_RS422();
         }
         public void Dispose()
         {
@@ -342,6 +347,22 @@ namespace Sydelin
         }
         public void DeviceChange(Message m)
         {
+        }
+        int update_step = 0;
+        public void UpdateStart()
+        {
+            update_step = 1;
+            QueryStart();
+        }
+        private bool UpdateStep(int step)
+        {
+            switch (step)
+            {
+                case 1: return OpenHexFile() && EraseDevice();
+                case 2: return ProgramVerify(); // ProgramMain goes on to Verify
+                case 3: return ResetDevice();
+            }
+            return false;
         }
         public bool QueryStart()
         {
@@ -777,6 +798,7 @@ namespace Sydelin
             catch (Exception _ex)
             {
                 PRINT_STATUS(THREAD_STATE.THREAD_NULL, "Load Failed: " + _ex.Message);
+                return false;
             }
             finally
             {
@@ -1067,6 +1089,9 @@ namespace Sydelin
             switch (bootloaderState)
             {
                 case (int)BOOTLOADER_STATE.IDLE:
+                    if (update_step > 0 && ResultsMessage == THREAD_STATE.SUCCESS && UpdateStep(update_step++))
+                        break;
+                    update_step = 0;
                     if (conn.Attached())
                         EnableButtons();
                     else
