@@ -19,12 +19,6 @@ if [ "$(id -u)" -ne 0 ]; then
     exit 2
 fi
 
-# One run at a time: the pty's name is the same for every run.
-if [ -z "${WITH_AMPLIFIER_LOCKED:-}" ]; then
-    export WITH_AMPLIFIER_LOCKED=1
-    exec flock -o /run/lock/with-amplifier.lock "${BASH_SOURCE[0]}" "$@"
-fi
-
 STUBS="$(cd "$(dirname "${BASH_SOURCE[0]}")" && pwd)"
 AMPSIM="$STUBS/AmpSim/bin/Debug/net48/AmpSim.exe"
 SHIM="$STUBS/ptyshim.so"
@@ -37,16 +31,6 @@ VETH_B="vampb$$"
 
 if [ ! -f "$AMPSIM" ]; then
     echo "$0: $AMPSIM is missing: dotnet build $STUBS/AmpSim/AmpSim.csproj" >&2
-    exit 2
-fi
-if [ ! -f "$SHIM" ]; then
-    gcc -shared -fPIC -o "$SHIM" "$STUBS/ptyshim.c" -ldl
-fi
-if [ -L "$TTY" ] && [ ! -e "$TTY" ]; then
-    rm -f "$TTY"    # left by a run that was killed
-fi
-if [ -e "$TTY" ]; then
-    echo "$0: $TTY exists already (another run?)" >&2
     exit 2
 fi
 
@@ -77,6 +61,22 @@ trap cleanup EXIT
 trap 'exit 130' INT
 trap 'exit 143' TERM
 
+# One run at a time, as the pty's name is the same for every run. The lock is held on fd 9,
+# which the processes started below do not get, so it ends with this script.
+exec 9>/run/lock/with-amplifier.lock
+until flock -w 1 9; do :; done
+
+if [ ! -f "$SHIM" ]; then
+    gcc -shared -fPIC -o "$SHIM" "$STUBS/ptyshim.c" -ldl
+fi
+if [ -L "$TTY" ] && [ ! -e "$TTY" ]; then
+    rm -f "$TTY"    # left by a run that was killed
+fi
+if [ -e "$TTY" ]; then
+    echo "$0: $TTY exists already (a run that was killed?)" >&2
+    exit 2
+fi
+
 in_ns() { ip netns exec "$NS" "$@"; }
 
 # The namespace: lo, and a veth pair whose both ends live inside it, so the root namespace and
@@ -90,7 +90,7 @@ in_ns ip link set "$VETH_A" up
 in_ns ip link set "$VETH_B" up
 
 # shellcheck disable=SC2086
-ip netns exec "$NS" mono "$AMPSIM" ${AMPSIM_ARGS:-} "$ADDR" "$PORT" &
+ip netns exec "$NS" mono "$AMPSIM" ${AMPSIM_ARGS:-} "$ADDR" "$PORT" 9>&- &
 AMP_PID=$!
 listening() {
     local l
@@ -106,7 +106,7 @@ listening || { echo "$0: AmpSim does not listen" >&2; exit 1; }
 
 # The pty. A process holding its slave side open keeps socat's master from seeing a hang-up, so
 # the link and its TCP connection stay up while the port is opened and closed again and again.
-ip netns exec "$NS" socat "PTY,link=$TTY,raw,echo=0" "TCP:$ADDR:$((PORT + 1))" &
+ip netns exec "$NS" socat "PTY,link=$TTY,raw,echo=0" "TCP:$ADDR:$((PORT + 1))" 9>&- &
 SOCAT_PID=$!
 for _ in $(seq 50); do
     [ -e "$TTY" ] && break
@@ -114,7 +114,7 @@ for _ in $(seq 50); do
     sleep 0.1
 done
 [ -e "$TTY" ] || { echo "$0: $TTY did not appear" >&2; exit 1; }
-sleep infinity <"$TTY" &
+sleep infinity <"$TTY" 9>&- &
 HOLD_PID=$!
 
 RUN=(env NI4882_STANDIN="$ADDR:$PORT" LD_PRELOAD="$SHIM" MONO_IOMAP=all)
@@ -122,7 +122,7 @@ if [ -z "${DISPLAY:-}" ]; then
     RUN+=(xvfb-run -a)
 fi
 # CMD runs in a process group of its own, so that an interrupted run can stop all of it.
-ip netns exec "$NS" setsid "${RUN[@]}" "$@" <&0 &
+ip netns exec "$NS" setsid "${RUN[@]}" "$@" <&0 9>&- &
 CMD_PID=$!
 rc=0
 wait "$CMD_PID" || rc=$?

@@ -607,7 +607,7 @@ namespace AmplifierControl {
                     default:
                         {
                             try {
-                                Thread.Sleep(-1);
+                                if (!ExitApp) Thread.Sleep(-1);
                             } catch (ThreadInterruptedException) {
                                 // the wake-up call
                             }

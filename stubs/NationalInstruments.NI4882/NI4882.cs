@@ -258,7 +258,9 @@ namespace NationalInstruments.NI4882
         {
             Drain();
             Send("*STB?");
-            string stb = Encoding.ASCII.GetString(Receive(TimeoutMs)).Trim();
+            byte[] r = Receive(TimeoutMs);
+            // In GPIB_MODE 1 the reply is framed: [length][checksum][data]['\n'].
+            string stb = (r.Length == r[0] + 3 ? Encoding.ASCII.GetString(r, 2, r[0]) : Encoding.ASCII.GetString(r)).Trim();
             int value;
             int.TryParse(stb, out value);
             value &= ~(int)SerialPollFlags.MAV;

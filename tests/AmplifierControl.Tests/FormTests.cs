@@ -44,7 +44,7 @@ namespace AmplifierControl.Tests
     /// </summary>
     public class FormJobs : IDisposable
     {
-        const string Own = "TCP_127.0.9.2:9761";
+        const string Own = "TCP_127.0.0.2:9761";
         Form1 form;
         Process sim;
         readonly Amplifier probe = new Amplifier();
@@ -58,9 +58,24 @@ namespace AmplifierControl.Tests
 
         public void Dispose()
         {
-            form?.Close();
             probe.Close();
             if (sim != null) { sim.Kill(); sim.WaitForExit(); }
+        }
+
+        /// <summary>Runs a job on a thread of its own (FormLoad names its thread once) and closes the form there.</summary>
+        void Job(Action body)
+        {
+            Exception err = null;
+            var t = new Thread(() =>
+            {
+                try { body(); } catch (Exception e) { err = e; }
+                try { form?.Close(); } catch (Exception e) { err = err ?? e; }
+            });
+            t.SetApartmentState(ApartmentState.STA);
+            t.IsBackground = true;
+            t.Start();
+            Assert.True(t.Join(120000), "the job hung");
+            if (err != null) System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(err).Throw();
         }
 
         Form1 Start(bool stopOnErrors = false)
@@ -76,12 +91,12 @@ namespace AmplifierControl.Tests
             return form;
         }
 
-        /// <summary>A stand-in of this test's own on 127.0.9.2, listed and chosen.</summary>
+        /// <summary>A stand-in of this test's own on 127.0.0.2, listed and chosen.</summary>
         void ChooseOwn(bool gsi)
         {
             string exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/AmpSim/bin/Debug/net48/AmpSim.exe");
-            sim = Process.Start(new ProcessStartInfo("mono", $"\"{exe}\" {(gsi ? "--gsi " : "")}127.0.9.2") { UseShellExecute = false });
-            Until(() => { try { new TcpClient("127.0.9.2", 9761).Close(); return true; } catch (SocketException) { return false; } });
+            sim = Process.Start(new ProcessStartInfo("mono", $"\"{exe}\" {(gsi ? "--gsi " : "")}127.0.0.2") { UseShellExecute = false });
+            Until(() => { try { new TcpClient("127.0.0.2", 9761).Close(); return true; } catch (SocketException) { return false; } });
             form.lbxAmpDevice.Items.Add(Own);
             Choose(Own);
         }
@@ -109,197 +124,227 @@ namespace AmplifierControl.Tests
         [Fact]
         public void StartRestoresSettingsScansAndShowsAbout()
         {
-            Start(stopOnErrors: true);
-            Assert.Equal(new Point(30, 40), form.Location);
-            Assert.Equal(16, form.Icon.Width);
-            Assert.True(form.cbxAmpAutoErrorBehaviour.Checked);
-            var items = form.lbxAmpDevice.Items.Cast<string>().ToList();
-            Assert.Contains("TCP_127.0.9.1:9761: AmpSim,AMP100,0,1.0", items);
-            Assert.Contains("GPIB.0.1: AmpSim,AMP100,0,1.0", items);
-            Assert.Equal("V " + Application.ProductVersion, form.Get<Label>("lblAboutVersion").Text);
-            Assert.Equal(Application.CompanyName, form.Get<Label>("lblAboutCompany").Text);
-            Assert.Equal(Application.ProductName, form.Get<Label>("lblAboutProduct").Text);
-            Assert.Matches(@"^\d{4}-\d\d-\d\d$", form.Get<Label>("lblAboutDate").Text);
+            Job(() =>
+            {
+                Start(stopOnErrors: true);
+                Assert.Equal(new Point(30, 40), form.Location);
+                Assert.Equal(16, form.Icon.Width);
+                Assert.True(form.cbxAmpAutoErrorBehaviour.Checked);
+                var items = form.lbxAmpDevice.Items.Cast<string>().ToList();
+                Assert.Contains("TCP_127.0.9.1:9761: AmpSim,AMP100,0,1.0", items);
+                Assert.Contains("GPIB.0.1: AmpSim,AMP100,0,1.0", items);
+                Assert.Equal("V 1.0.0", form.Get<Label>("lblAboutVersion").Text);
+                Assert.Equal("Sydelin", form.Get<Label>("lblAboutCompany").Text);
+                Assert.Equal("Amplifier Control", form.Get<Label>("lblAboutProduct").Text);
+                Assert.Matches(@"^\d{4}-\d\d-\d\d$", form.Get<Label>("lblAboutDate").Text);
+            });
         }
 
         [Fact]
         public void ChooseDeviceConnectsAndGpibClears()
         {
-            Start();
-            Choose("TCP_127.0.9.1");
-            Assert.Equal(Color.LightGreen, form.lbxAmpDevice.BackColor);
-            Assert.True(form.btnAmpIdentify.Enabled);
-            Assert.False(form.btnAmpSDC.Visible);
+            Job(() =>
+            {
+                Start();
+                Choose("TCP_127.0.9.1");
+                Assert.Equal(Color.LightGreen, form.lbxAmpDevice.BackColor);
+                Assert.True(form.btnAmpIdentify.Enabled);
+                Assert.False(form.btnAmpSDC.Visible);
 
-            form.lbxAmpDevice.Items.Add("TCP_127.0.9.9:9761");
-            Choose("TCP_127.0.9.9");
-            Assert.Equal("[not connected]", form.tbxAmpResponse.Text);
-            Assert.False(form.btnAmpIdentify.Enabled);
+                form.lbxAmpDevice.Items.Add("TCP_127.0.9.9:9761");
+                Choose("TCP_127.0.9.9");
+                Assert.Equal("[not connected]", form.tbxAmpResponse.Text);
+                Assert.False(form.btnAmpIdentify.Enabled);
 
-            Choose("GPIB.0.1");
-            Assert.Equal(Color.LightGreen, form.lbxAmpDevice.BackColor);
-            Assert.True(form.btnAmpSDC.Visible && form.btnAmpIFC.Visible && form.tbxAmpStatus.Visible);
-            form.btnAmpSDC.PerformClick();
-            Assert.DoesNotMatch("Error", form.tbxAmpResponse.Text);
-            form.btnAmpIFC.PerformClick();
-            Assert.DoesNotMatch("Error", form.tbxAmpResponse.Text);
-            Until(() => form.tbxAmpStatus.Text != "" && !form.tbxAmpStatus.Text.StartsWith("Error"));
+                Choose("GPIB.0.1");
+                Assert.Equal(Color.LightGreen, form.lbxAmpDevice.BackColor);
+                Assert.True(form.btnAmpSDC.Visible && form.btnAmpIFC.Visible && form.tbxAmpStatus.Visible);
+                form.btnAmpSDC.PerformClick();
+                Assert.DoesNotMatch("Error", form.tbxAmpResponse.Text);
+                form.btnAmpIFC.PerformClick();
+                Assert.DoesNotMatch("Error", form.tbxAmpResponse.Text);
+                Until(() => form.tbxAmpStatus.Text != "" && !form.tbxAmpStatus.Text.StartsWith("Error"));
+            });
         }
 
         [Fact]
         public void ManualQueriesCommandsAndHelp()
         {
-            Start();
-            Choose("TCP_127.0.9.1");
-            Tab("tabAmpManual");
-            form.btnAmpIdentify.PerformClick();
-            Assert.Equal("AmpSim,AMP100,0,1.0", form.tbxAmpResponse.Text);
-            foreach (var b in new[] { form.btnAmpType, form.btnAmpUptime, form.btnAmpRuntime, form.btnAmpTemp, form.btnAmpSupplyA,
-                                      form.btnAmpSupplyB, form.btnAmpSupplyC, form.btnAmpPower, form.btnAmpReflected, form.btnAmpOper,
-                                      form.btnAmpFault, form.btnAmpInterlock, form.btnAmpSerialPoll, form.btnAmpLockedGet, form.btnAmpStartupStateGet })
+            Job(() =>
             {
-                form.tbxAmpResponse.Text = "";
-                b.PerformClick();
-                Assert.True(form.tbxAmpResponse.Text != "" && !form.tbxAmpResponse.Text.StartsWith("Error"), b.Name + ": " + form.tbxAmpResponse.Text);
-            }
-            Assert.False(form.btnAmpGsiFLoc.Visible);
+                Start();
+                Choose("TCP_127.0.9.1");
+                Tab("tabAmpManual");
+                form.btnAmpIdentify.PerformClick();
+                Assert.Equal("AmpSim,AMP100,0,1.0", form.tbxAmpResponse.Text);
+                foreach (var b in new[] { form.btnAmpType, form.btnAmpUptime, form.btnAmpRuntime, form.btnAmpTemp, form.btnAmpSupplyA,
+                                          form.btnAmpSupplyB, form.btnAmpSupplyC, form.btnAmpPower, form.btnAmpReflected, form.btnAmpOper,
+                                          form.btnAmpFault, form.btnAmpInterlock, form.btnAmpSerialPoll, form.btnAmpLockedGet, form.btnAmpStartupStateGet })
+                {
+                    form.tbxAmpResponse.Text = "";
+                    b.PerformClick();
+                    Assert.True(form.tbxAmpResponse.Text != "" && !form.tbxAmpResponse.Text.StartsWith("Error"), b.Name + ": " + form.tbxAmpResponse.Text);
+                }
+                Assert.False(form.btnAmpGsiFLoc.Visible);
 
-            form.btnAmpMute.PerformClick();
-            Assert.Equal("0", probe.Operate);
-            form.btnAmpUnmute.PerformClick();
-            Assert.Equal("1", probe.Operate);
-            form.btnAmpStandby2.PerformClick();
-            Assert.Equal("0", probe.Operate);
-            form.btnAmpLock.PerformClick();
-            Assert.Equal("1", probe.Locked);
-            form.btnAmpUnlock.PerformClick();
-            Assert.Equal("0", probe.Locked);
+                form.btnAmpMute.PerformClick();
+                Assert.Equal("0", probe.Operate);
+                form.btnAmpUnmute.PerformClick();
+                Assert.Equal("1", probe.Operate);
+                form.btnAmpStandby2.PerformClick();
+                Assert.Equal("0", probe.Operate);
+                form.btnAmpLock.PerformClick();
+                Assert.Equal("1", probe.Locked);
+                form.btnAmpUnlock.PerformClick();
+                Assert.Equal("0", probe.Locked);
 
-            form.cbxAmpStartupState.Checked = true;
-            Assert.Equal("1", probe.BootState);
-            form.cbxAmpStartupState.Checked = false;
-            Assert.Equal("0", probe.BootState);
-            form.tbxAmpManualCustom.Text = "GPIB_ADDR?";
-            form.btnAmpManualCustom.PerformClick();
-            Assert.Equal("1", form.tbxAmpResponse.Text);
-            form.tbxAmpManualCustom.Text = "*TST?";
-            form.Call("tbxAmpManualCustom_KeyPress", form.tbxAmpManualCustom, new KeyPressEventArgs('\r'));
-            Assert.Equal("1", form.tbxAmpResponse.Text);
-            form.cbxAmpWaitSRQ.Checked = true;
-            Assert.True(form.Get<Amplifier>("amp").WaitSRQ);
-            form.cbxAmpGpibMode.Checked = true;
-            Assert.Equal("1", probe.GpibMode);
-            form.cbxAmpGpibMode.Checked = false;
-            Assert.Equal("0", probe.GpibMode);
+                form.cbxAmpStartupState.Checked = true;
+                Assert.Equal("1", probe.BootState);
+                form.cbxAmpStartupState.Checked = false;
+                Assert.Equal("0", probe.BootState);
+                form.tbxAmpManualCustom.Text = "GPIB_ADDR?";
+                form.btnAmpManualCustom.PerformClick();
+                Assert.Equal("1", form.tbxAmpResponse.Text);
+                form.tbxAmpManualCustom.Text = "*TST?";
+                form.Call("tbxAmpManualCustom_KeyPress", form.tbxAmpManualCustom, new KeyPressEventArgs('\r'));
+                Assert.Equal("1", form.tbxAmpResponse.Text);
+                form.cbxAmpWaitSRQ.Checked = true;
+                Assert.True(form.Get<Amplifier>("amp").WaitSRQ);
+                form.cbxAmpGpibMode.Checked = true;
+                Assert.Equal("1", probe.GpibMode);
+                form.cbxAmpGpibMode.Checked = false;
+                Assert.Equal("0", probe.GpibMode);
 
-            Assert.Equal("*IDN? - identification: maker,model,serial,version", Help(form.btnHelp).tbxResponse.Lines[0]);
-            Assert.Contains("BOOTLOAD_LKWS", Help(form.btnHelpList).tbxResponse.Lines);
-            Assert.Equal("SCALE_FWD_OPW x - forward scale", Help(form.btnHelpInternal).tbxResponse.Lines[0]);
+                Assert.Equal("*IDN? - identification: maker,model,serial,version", Help(form.btnHelp).tbxResponse.Lines[0]);
+                Assert.Contains("BOOTLOAD_LKWS", Help(form.btnHelpList).tbxResponse.Lines);
+                Assert.Equal("SCALE_FWD_OPW x - forward scale", Help(form.btnHelpInternal).tbxResponse.Lines[0]);
+            });
         }
 
         [Fact]
         public void ManualTypeShowsGsiButtons()
         {
-            Start();
-            ChooseOwn(gsi: true);
-            Tab("tabAmpManual");
-            form.btnAmpType.PerformClick();
-            Assert.Equal("AMP, GSI, 1", form.tbxAmpResponse.Text);
-            Assert.True(form.btnAmpGsiFLoc.Visible && form.btnAmpGsiFTrip.Visible && form.btnAmpGsiStatus.Visible);
-            Assert.False(form.btnAmpSupplyA.Visible);
-            form.btnAmpGsiStatus.PerformClick();
-            Assert.Equal("OPERATE", form.tbxAmpResponse.Text);
+            Job(() =>
+            {
+                Start();
+                ChooseOwn(gsi: true);
+                Tab("tabAmpManual");
+                form.btnAmpType.PerformClick();
+                Assert.Equal("AMP, GSI, 1", form.tbxAmpResponse.Text);
+                Assert.True(form.btnAmpGsiFLoc.Visible && form.btnAmpGsiFTrip.Visible && form.btnAmpGsiStatus.Visible);
+                Assert.False(form.btnAmpSupplyA.Visible);
+                form.btnAmpGsiStatus.PerformClick();
+                Assert.Equal("OPERATE", form.tbxAmpResponse.Text);
+            });
         }
 
         [Fact]
         public void AutoPollsCountsErrorsStopsAndSavesRate()
         {
-            Start();
-            ChooseOwn(gsi: false);
-            Tab("tabAmpAuto");
-            Until(() => form.tbxAmpIdentify.Text == "AmpSim,AMP100,0,1.0" && form.cbxAmpOperate.Checked);
-            Assert.Equal("0", form.tbxAmpErrorCount.Text);
-            form.nudAmpUpdateTime.Value = 200;
-            Assert.Equal(200, S.Default.UpdateRate);
+            Job(() =>
+            {
+                Start();
+                ChooseOwn(gsi: false);
+                Tab("tabAmpAuto");
+                Until(() => form.tbxAmpIdentify.Text == "AmpSim,AMP100,0,1.0" && form.cbxAmpOperate.Checked);
+                Assert.Equal("0", form.tbxAmpErrorCount.Text);
+                form.nudAmpUpdateTime.Value = 200;
+                Assert.Equal(200, S.Default.UpdateRate);
 
-            sim.Kill();
-            sim.WaitForExit();
-            Until(() => form.tbxAmpErrorCount.Text != "0");
-            form.cbxAmpAutoErrorBehaviour.Checked = true;
-            Until(() => form.lbxAmpDevice.BackColor == SystemColors.Control && !form.btnAmpIdentify.Enabled);
-            sim = null;
+                sim.Kill();
+                sim.WaitForExit();
+                Until(() => form.tbxAmpErrorCount.Text != "0");
+                form.cbxAmpAutoErrorBehaviour.Checked = true;
+                Until(() => form.lbxAmpDevice.BackColor == SystemColors.Control && !form.btnAmpIdentify.Enabled);
+                sim = null;
 
-            form.Close();
-            form = null;
-            S.Default.Reload();
-            Assert.Equal(200, S.Default.UpdateRate);
+                form.Close();
+                form = null;
+                S.Default.Reload();
+                Assert.Equal(200, S.Default.UpdateRate);
+            });
         }
 
         [Fact]
         public void FrontPanelShowsDisplayLedsKeysAndMaker()
         {
-            Start();
-            Choose("TCP_127.0.9.1");
-            Tab("tabAmpPanel");
-            Until(() => form.Get<string>("panelmodel") == "AMP100" && form.pbxAmpDisplay.Visible);
-            Assert.Equal("AmpSim", form.Get<string>("panelmanuf"));
-            Assert.Contains(form.Get<Rectangle[]>("litpixels"), r => !r.IsEmpty);
+            Job(() =>
+            {
+                Start();
+                Choose("TCP_127.0.9.1");
+                Tab("tabAmpPanel");
+                Until(() => form.Get<string>("panelmodel") == "AMP100" && form.pbxAmpDisplay.Visible);
+                Assert.Equal("AmpSim", form.Get<string>("panelmanuf"));
+                Assert.Contains(form.Get<Rectangle[]>("litpixels"), r => !r.IsEmpty);
 
-            form.btnAmpPanel1.PerformClick();
-            byte[] page1 = (byte[])probe.Display.Clone();
-            form.btnAmpPanel4.PerformClick();
-            Assert.NotEqual(page1, probe.Display);
-            form.btnAmpPanel1.PerformClick();
+                form.btnAmpPanel1.PerformClick();
+                byte[] page1 = (byte[])probe.Display.Clone();
+                form.btnAmpPanel4.PerformClick();
+                Assert.NotEqual(page1, probe.Display);
+                form.btnAmpPanel1.PerformClick();
 
-            form.Call("FrontPanelButton_Click", form.pbxAmpButton, EventArgs.Empty);
-            Assert.True(probe.RemoteLeds.Standby);
-            Until(() => form.Get<bool>("button_lit"));
-            probe.Command("LOCK");
-            Until(() => form.Get<Amplifier.Leds>("leds").Local);
+                form.Call("FrontPanelButton_Click", form.pbxAmpButton, EventArgs.Empty);
+                Assert.True(probe.RemoteLeds.Standby);
+                Until(() => form.Get<bool>("button_lit"));
+                probe.Command("LOCK");
+                Until(() => form.Get<Amplifier.Leds>("leds").Local);
+            });
         }
 
         [Fact]
         public void FrontPanelShowsCheckerboardWithoutDisplay()
         {
-            Start();
-            Choose("TCP_127.0.9.1");
-            form.Get<Amplifier>("amp").With(new Scripted { R = { ["*TST?"] = "1", ["TYPE?"] = "AMP, STD, 1", ["DISP_BUF"] = "Error: busy" } });
-            Tab("tabAmpPanel");
-            Until(() => form.Get<Rectangle[]>("litpixels")?.Count(r => !r.IsEmpty) == 2048);
+            Job(() =>
+            {
+                Start();
+                Choose("TCP_127.0.9.1");
+                form.Get<Amplifier>("amp").With(new Scripted { R = { ["*TST?"] = "1", ["TYPE?"] = "AMP, STD, 1", ["DISP_BUF"] = "Error: busy" } });
+                Tab("tabAmpPanel");
+                Until(() => form.Get<Rectangle[]>("litpixels")?.Count(r => !r.IsEmpty) == 2048);
+            });
         }
 
         [Fact]
         public void FrontPanelShowsGsiPanel()
         {
-            Start();
-            ChooseOwn(gsi: true);
-            Tab("tabAmpPanel");
-            Until(() => form.pbxAmpGsiPanel.Visible && form.Get<string>("panelmodel") == "GSI100");
-            Assert.False(form.pbxAmpDisplay.Visible);
+            Job(() =>
+            {
+                Start();
+                ChooseOwn(gsi: true);
+                Tab("tabAmpPanel");
+                Until(() => form.pbxAmpGsiPanel.Visible && form.Get<string>("panelmodel") == "GSI100");
+                Assert.False(form.pbxAmpDisplay.Visible);
+            });
         }
 
         [Fact]
         public void UpdateWithoutDeviceLogsNoDevice()
         {
-            Start();
-            Tab("tabAmpUpdate");
-            Assert.Null(form.lbxAmpDevice.SelectedItem);
-            form.btnAmpUpdate.PerformClick();
-            Assert.Contains(form.lbxAmpUpdateListbox.Items.Cast<object>(), i => i.ToString().Contains("No device attached"));
+            Job(() =>
+            {
+                Start();
+                Tab("tabAmpUpdate");
+                Assert.Null(form.lbxAmpDevice.SelectedItem);
+                form.btnAmpUpdate.PerformClick();
+                Assert.Contains(form.lbxAmpUpdateListbox.Items.Cast<object>(), i => i.ToString().Contains("No device attached"));
+            });
         }
 
         [Fact]
         public void CloseSavesPositionAndStopOnErrors()
         {
-            Start();
-            form.Location = new Point(55, 66);
-            form.cbxAmpAutoErrorBehaviour.Checked = true;
-            form.Close();
-            form = null;
-            S.Default.Reload();
-            Assert.Equal(55, S.Default.WindowX);
-            Assert.Equal(66, S.Default.WindowY);
-            Assert.True(S.Default.StopOnErrors);
+            Job(() =>
+            {
+                Start();
+                form.Location = new Point(55, 66);
+                form.cbxAmpAutoErrorBehaviour.Checked = true;
+                form.Close();
+                form = null;
+                S.Default.Reload();
+                Assert.Equal(55, S.Default.WindowX);
+                Assert.Equal(66, S.Default.WindowY);
+                Assert.True(S.Default.StopOnErrors);
+            });
         }
     }
 }

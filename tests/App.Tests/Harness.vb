@@ -113,7 +113,7 @@ Friend Module Harness
     ''' Fresh settings (no earlier run counts), then a loaded Form1 on a new STA thread (FormLoad
     ''' names its thread once), the body, and the close.
     ''' </summary>
-    Sub WithForm(body As Action(Of Form1), Optional boardId As String = "", Optional closeIt As Boolean = True)
+    Sub WithForm(body As Action(Of Form1), Optional boardId As String = "")
         Dim err As Exception = Nothing
         Dim t As New Thread(
             Sub()
@@ -128,7 +128,7 @@ Friend Module Harness
                     Try
                         body(f)
                     Finally
-                        If closeIt Then f.Close()
+                        If Not f.IsDisposed Then f.Close()
                     End Try
                 Catch ex As Exception
                     err = ex

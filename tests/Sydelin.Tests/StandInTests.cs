@@ -84,6 +84,9 @@ namespace Sydelin.Tests
             amp.GpibMode = "1";
             Assert.Equal("1", amp.GpibMode);
             Assert.StartsWith("Maker,", amp.Identification);
+            amp.Locked = "1";
+            Assert.Contains(" B2 ", amp.SerialPoll());
+            amp.Locked = "0";
             amp.GpibMode = "0";
             Assert.Equal("0", amp.GpibMode);
         }
