@@ -448,6 +448,9 @@ Partial Public Class Form1
         ' all controls in the process.
         Control.CheckForIllegalCrossThreadCalls = False
         Do
+            ' Under mono a control's setter can wait on a lock, where an Interrupt meant to wake a
+            ' sleep lands instead; it only cuts that pass short.
+            Try
             If (AmpMode = AmpModeEnum.MODE_TEXT) Then
 
                 AutoReadText()
@@ -456,13 +459,16 @@ Partial Public Class Form1
 
             Else
 
-                ' In manual mode the loop blocks here until Thread.Interrupt wakes it.
+                ' In manual mode the loop blocks here until Thread.Interrupt wakes it. A close whose
+                ' interrupt was spent on the update-rate sleep has set ExitApp, so it is not entered.
                 Try
-                    Thread.Sleep(System.Threading.Timeout.Infinite)
+                    If Not ExitApp Then Thread.Sleep(System.Threading.Timeout.Infinite)
                 Catch ex As ThreadInterruptedException
                 End Try
 
             End If
+            Catch ex As ThreadInterruptedException
+            End Try
 
             ' Checked after every pass so the thread can leave its loop.
             If ExitApp Then Exit Do

@@ -152,7 +152,7 @@ static class AmpSim
                     lock (gate)
                     {
                         string r = Execute(text);
-                        reply = gpibLink && gpibMode == 1 ? GpibFrame(r) : Encoding.ASCII.GetBytes(r + "\n");
+                        reply = gpibLink && gpibMode == 1 && r != "" ? GpibFrame(r) : Encoding.ASCII.GetBytes(r + "\n");
                     }
                     Send(s, reply);
                 }
@@ -200,6 +200,7 @@ static class AmpSim
         {
             case "*IDN?": return maker + "," + model + "," + serial + "," + Version;
             case "*TST?": return "1";
+            case "*ESE": case "*SRE": case "*PRE": return "";   // status enables: no message
             case "*STB?": return Leds().ToString(inv);
             case "TYPE?": return gsi ? "AMP, GSI, 1" : "AMP, STD, 1";
             case "UPTIME?": return ((long)(DateTime.UtcNow - upSince).TotalSeconds).ToString(inv);

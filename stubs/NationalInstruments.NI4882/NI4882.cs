@@ -151,7 +151,7 @@ namespace NationalInstruments.NI4882
             return GpibStatusFlags.ControllerInCharge | GpibStatusFlags.IOComplete | (srq ? GpibStatusFlags.ServiceRequest : 0);
         }
 
-        public void ParallelPollConfigure(Address address, int line, int sense) { }
+        public void ParallelPollConfigure(Address address, int pollLine, int options) { }
 
         public void ParallelPollUnconfigure() { }
 
@@ -225,7 +225,8 @@ namespace NationalInstruments.NI4882
             while (outstanding > 0)
             {
                 outstanding--;
-                replies.Enqueue(Receive(TimeoutMs));
+                byte[] r = Receive(TimeoutMs);
+                if (r.Length > 1) replies.Enqueue(r);   // a bare '\n': the command sent no message
             }
             Board.srq = replies.Count > 0;
         }

@@ -23,6 +23,13 @@ namespace AmplifierControl.Tests
         public static object Call(this object o, string name, params object[] args) =>
             (o as Type ?? o.GetType()).GetMethod(name, All).Invoke(o is Type ? null : o, args);
 
+        /// <summary>Runs the library's finalizers (they write traces) while the console is still there, not at unload.</summary>
+        public static void RunFinalizers()
+        {
+            GC.Collect();
+            GC.WaitForPendingFinalizers();
+        }
+
         /// <summary>Puts a Connection in place of an Amplifier's own.</summary>
         public static Amplifier With(this Amplifier amp, Connection c)
         {
@@ -60,6 +67,7 @@ namespace AmplifierControl.Tests
         {
             probe.Close();
             if (sim != null) { sim.Kill(); sim.WaitForExit(); }
+            Priv.RunFinalizers();
         }
 
         /// <summary>Runs a job on a thread of its own (FormLoad names its thread once) and closes the form there.</summary>

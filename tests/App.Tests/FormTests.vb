@@ -99,7 +99,7 @@ Public Class FormTests
                 f.btnAmpMute.PerformClick()
                 Assert.Equal("OK", f.tbxAmpResponse.Text)
                 Assert.Equal("0", a.Operate)
-                f.btnAmpStandby.PerformClick()
+                f.btnAmpStandby2.PerformClick()
                 Assert.True(a.RemoteLeds.Standby)
                 f.btnAmpUnmute.PerformClick()
                 Assert.Equal("1", a.Operate)

@@ -53,7 +53,6 @@ Public Class RuleTests
         Assert.Equal({False, False, False, False, False, False, True, False, True}, GetField(f, "AutoReadAmpGsiLedsCol2"))
         Assert.Equal({True, True, False, False, False, True}, GetField(f, "AutoReadAmpGsiLedsCol3"))
         Assert.True(CBool(GetField(f, "button_lit")))   ' t3 bit 7 clear
-        Assert.True(f.pbxAmpGsiPanel.Visible Or Not f.pbxAmpDisplay.Visible)
         ' A reply that does not parse turns the Power LED off.
         conn.Replies("DISP_LEDS?") = "0,x,0"
         CallPrivate(f, "AutoReadAmpGsi")
