@@ -23,9 +23,11 @@ namespace AmplifierControl.Tests
         public static object Call(this object o, string name, params object[] args) =>
             (o as Type ?? o.GetType()).GetMethod(name, All).Invoke(o is Type ? null : o, args);
 
-        /// <summary>Runs the library's finalizers (they write traces) while the console is still there, not at unload.</summary>
+        /// <summary>Runs the library's finalizers now, not at the unload, and without traces, which they would
+        /// write to a console that is gone by then.</summary>
         public static void RunFinalizers()
         {
+            Globals.DebugOn = false;
             GC.Collect();
             GC.WaitForPendingFinalizers();
         }
@@ -95,7 +97,6 @@ namespace AmplifierControl.Tests
             S.Default.AmpBoardId = "";
             form = new Form1();
             form.Show();
-            Application.DoEvents();
             return form;
         }
 
@@ -114,10 +115,12 @@ namespace AmplifierControl.Tests
 
         void Tab(string name) => form.tcAmpMode.SelectedTab = form.tcAmpMode.TabPages[name];
 
-        static void Until(Func<bool> ok, int ms = 20000)
+        /// <summary>Waits for the auto thread. Only pump, for a timer, where it sleeps: it touches the controls
+        /// from its own thread, and Mono's painting on this one can race with that.</summary>
+        static void Until(Func<bool> ok, bool pump = false)
         {
             var sw = Stopwatch.StartNew();
-            while (!ok() && sw.ElapsedMilliseconds < ms) { Application.DoEvents(); Thread.Sleep(20); }
+            while (!ok() && sw.ElapsedMilliseconds < 20000) { if (pump) Application.DoEvents(); Thread.Sleep(20); }
             Assert.True(ok());
         }
 
@@ -165,13 +168,14 @@ namespace AmplifierControl.Tests
                 Assert.False(form.btnAmpIdentify.Enabled);
 
                 Choose("GPIB.0.1");
+                Tab("tabAmpManual");
                 Assert.Equal(Color.LightGreen, form.lbxAmpDevice.BackColor);
                 Assert.True(form.btnAmpSDC.Visible && form.btnAmpIFC.Visible && form.tbxAmpStatus.Visible);
                 form.btnAmpSDC.PerformClick();
                 Assert.DoesNotMatch("Error", form.tbxAmpResponse.Text);
                 form.btnAmpIFC.PerformClick();
                 Assert.DoesNotMatch("Error", form.tbxAmpResponse.Text);
-                Until(() => form.tbxAmpStatus.Text != "" && !form.tbxAmpStatus.Text.StartsWith("Error"));
+                Until(() => form.tbxAmpStatus.Text != "" && !form.tbxAmpStatus.Text.StartsWith("Error"), pump: true);
             });
         }
 
