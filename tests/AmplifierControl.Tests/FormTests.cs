@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Diagnostics;
 using System.Drawing;
 using System.IO;
@@ -7,7 +8,6 @@ using System.Net.Sockets;
 using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
-using AmplifierControl;
 using Sydelin;
 using Xunit;
 using S = AmplifierControl.Properties.Settings;
@@ -43,7 +43,7 @@ namespace AmplifierControl.Tests
     /// <summary>Answers queries from a table; anything else is an unknown command.</summary>
     class Scripted : Connection_Default
     {
-        public System.Collections.Generic.Dictionary<string, string> R = new System.Collections.Generic.Dictionary<string, string> { ["*TST?"] = "1" };
+        public Dictionary<string, string> R = new Dictionary<string, string> { ["*TST?"] = "1" };
         public override string Query(string s) => R.TryGetValue(s, out var r) ? r : "Error: UNRECOGNISED COMMAND";
     }
 
@@ -103,7 +103,7 @@ namespace AmplifierControl.Tests
         /// <summary>A stand-in of this test's own on 127.0.0.2, listed and chosen.</summary>
         void ChooseOwn(bool gsi)
         {
-            string exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/AmpSim/bin/Debug/net48/AmpSim.exe");
+            string exe = Path.Combine(Path.GetDirectoryName(new Uri(typeof(FormJobs).Assembly.CodeBase).LocalPath), "../../../../../stubs/AmpSim/bin/Debug/net48/AmpSim.exe");
             sim = Process.Start(new ProcessStartInfo("mono", $"\"{exe}\" {(gsi ? "--gsi " : "")}127.0.0.2") { UseShellExecute = false });
             Until(() => { try { new TcpClient("127.0.0.2", 9761).Close(); return true; } catch (SocketException) { return false; } });
             form.lbxAmpDevice.Items.Add(Own);
@@ -144,9 +144,10 @@ namespace AmplifierControl.Tests
                 var items = form.lbxAmpDevice.Items.Cast<string>().ToList();
                 Assert.Contains("TCP_127.0.9.1:9761: AmpSim,AMP100,0,1.0", items);
                 Assert.Contains("GPIB.0.1: AmpSim,AMP100,0,1.0", items);
-                Assert.Equal("V 1.0.0", form.Get<Label>("lblAboutVersion").Text);
-                Assert.Equal("Sydelin", form.Get<Label>("lblAboutCompany").Text);
-                Assert.Equal("Amplifier Control", form.Get<Label>("lblAboutProduct").Text);
+                // the entry assembly's, here the test runner's (or, with app domains, none: then AmplifierControl's)
+                Assert.Matches(@"^V \d+\.\d+", form.Get<Label>("lblAboutVersion").Text);
+                Assert.NotEmpty(form.Get<Label>("lblAboutCompany").Text);
+                Assert.NotEmpty(form.Get<Label>("lblAboutProduct").Text);
                 Assert.Matches(@"^\d{4}-\d\d-\d\d$", form.Get<Label>("lblAboutDate").Text);
             });
         }
@@ -171,10 +172,12 @@ namespace AmplifierControl.Tests
                 Tab("tabAmpManual");
                 Assert.Equal(Color.LightGreen, form.lbxAmpDevice.BackColor);
                 Assert.True(form.btnAmpSDC.Visible && form.btnAmpIFC.Visible && form.tbxAmpStatus.Visible);
-                form.btnAmpSDC.PerformClick();
-                Assert.DoesNotMatch("Error", form.tbxAmpResponse.Text);
-                form.btnAmpIFC.PerformClick();
-                Assert.DoesNotMatch("Error", form.tbxAmpResponse.Text);
+                foreach (var b in new[] { form.btnAmpSDC, form.btnAmpIFC })
+                {
+                    form.tbxAmpResponse.Text = "x";
+                    b.PerformClick();
+                    Assert.Equal("", form.tbxAmpResponse.Text);     // "" = done, else "Error: ..."
+                }
                 Until(() => form.tbxAmpStatus.Text != "" && !form.tbxAmpStatus.Text.StartsWith("Error"), pump: true);
             });
         }
