@@ -59,7 +59,7 @@ namespace Sydelin
             {
                 if (disposing)
                 {
-
+                    Close();
                 }
             }
             disposed = true;

@@ -118,11 +118,5 @@ namespace Sydelin
                 return false;
             }
         }
-
-        protected override void CleanUp(bool disposing)
-        {
-            Close();
-            base.CleanUp(disposing);
-        }
     }
 }

@@ -137,11 +137,5 @@ namespace Sydelin
                 return false;
             }
         }
-
-        protected override void CleanUp(bool disposing)
-        {
-            Close();
-            base.CleanUp(disposing);
-        }
     }
 }
