@@ -1,6 +1,6 @@
 #!/bin/bash
 # Stand-in for the amplifier's surroundings: runs CMD inside a network namespace of its own that
-# holds the amplifier stand-in, so a scan reaches nothing but this machine (see PLAN.md).
+# holds the amplifier stand-in, so a scan reaches nothing but this machine (see README.md).
 #  - a network namespace with lo up and a veth pair inside, one end holding 127.0.9.1/24;
 #  - AmpSim on 127.0.9.1:9761 (serial side on 9762), given $AMPSIM_ARGS (e.g. --gsi);
 #  - socat linking a pty as /dev/ttyS_COM1 to the serial side, with stubs/ptyshim.so preloaded;

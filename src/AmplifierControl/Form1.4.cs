@@ -796,7 +796,7 @@ namespace AmplifierControl
 			if (lbxAmpDevice.SelectedItem != null) {
 				if (amp.AdaptorName().StartsWith("USB")) {
 					upd = new UpdaterUSB32(lbxAmpDevice.SelectedItem.ToString(), lbxAmpUpdateListbox, progbarAmpUpdate, AmpUpdaterEnabled, AmpUpdaterBusy, AmpUpdaterDisabled);
-				} else if (lbxAmpDevice.SelectedItem.ToString().StartsWith("COM")) {
+				} else if (amp.AdaptorName().Contains("COM")) {
 					upd = new UpdaterRS422(lbxAmpDevice.SelectedItem.ToString(), lbxAmpUpdateListbox, progbarAmpUpdate, AmpUpdaterEnabled, AmpUpdaterBusy, AmpUpdaterDisabled);
 				}
 			} else {

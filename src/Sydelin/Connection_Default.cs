@@ -38,7 +38,7 @@ namespace Sydelin
 
         ~Connection_Default()
         {
-            Dispose(false);
+            if (!Environment.HasShutdownStarted) Dispose(false);
         }
 
         #endregion

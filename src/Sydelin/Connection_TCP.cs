@@ -25,7 +25,7 @@ namespace Sydelin
         }
         ~Connection_TCP()
         {
-            Dispose(false);
+            if (!Environment.HasShutdownStarted) Dispose(false);
         }
         public override void Dispose()
         {

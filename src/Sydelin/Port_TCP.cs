@@ -38,7 +38,7 @@ namespace Sydelin
         }
         ~Port_TCP()
         {
-            CleanUp(false);
+            if (!Environment.HasShutdownStarted) CleanUp(false);
         }
 
         public void Dispose()

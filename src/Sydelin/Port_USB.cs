@@ -28,7 +28,7 @@ namespace Sydelin
 
         ~Port_USB()
         {
-            Close();
+            if (!Environment.HasShutdownStarted) Close();
         }
 
         private void Debug(string s)
@@ -54,13 +54,13 @@ namespace Sydelin
 
         public override List<string> Enumerate()
         {
-            return Devices().Select(d => "USB_" + d.DevicePath).ToList();
+            return Devices().Select(d => "USB_" + d.GetFileSystemName()).ToList();
         }
 
         public override ReturnCodes Open(string deviceName)
         {
             Close();
-            HidDevice device = Devices().FirstOrDefault(d => "USB_" + d.DevicePath == deviceName.Split(':')[0]);
+            HidDevice device = Devices().FirstOrDefault(d => "USB_" + d.GetFileSystemName() == deviceName.Split(':')[0]);
             if (device == null || !device.TryOpen(out stream))
             {
                 Debug("Open: Failed: " + deviceName);

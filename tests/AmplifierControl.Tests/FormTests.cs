@@ -23,15 +23,6 @@ namespace AmplifierControl.Tests
         public static object Call(this object o, string name, params object[] args) =>
             (o as Type ?? o.GetType()).GetMethod(name, All).Invoke(o is Type ? null : o, args);
 
-        /// <summary>Runs the library's finalizers now, not at the unload, and without traces, which they would
-        /// write to a console that is gone by then.</summary>
-        public static void RunFinalizers()
-        {
-            Globals.DebugOn = false;
-            GC.Collect();
-            GC.WaitForPendingFinalizers();
-        }
-
         /// <summary>Puts a Connection in place of an Amplifier's own.</summary>
         public static Amplifier With(this Amplifier amp, Connection c)
         {
@@ -69,7 +60,6 @@ namespace AmplifierControl.Tests
         {
             probe.Close();
             if (sim != null) { sim.Kill(); sim.WaitForExit(); }
-            Priv.RunFinalizers();
         }
 
         /// <summary>Runs a job on a thread of its own (FormLoad names its thread once) and closes the form there.</summary>
@@ -342,6 +332,21 @@ namespace AmplifierControl.Tests
                 Assert.Null(form.lbxAmpDevice.SelectedItem);
                 form.btnAmpUpdate.PerformClick();
                 Assert.Contains(form.lbxAmpUpdateListbox.Items.Cast<object>(), i => i.ToString().Contains("No device attached"));
+            });
+        }
+
+        [Fact]
+        public void UpdateOnRs422EntryProgramsTheAmplifier()
+        {
+            Job(() =>
+            {
+                Start();
+                Choose("/dev/ttyS_COM1");
+                Tab("tabAmpUpdate");
+                Assert.Equal("Query Successful|Loading Hex File Complete|Erase Complete|Programming Complete|Verify completed ok|Device Successfully Reset".Split('|'),
+                    Sydelin.Tests.UpdaterTests.RunUpdate(":10100000404142434445464748494A4B4C4D4E4F68", form.lbxAmpUpdateListbox, form.btnAmpUpdate.PerformClick, "Device Successfully Reset"));
+                form.btnAmpUpdateStop.PerformClick();
+                Assert.Equal(Enumerable.Range(0x40, 16).Select(i => (byte)i), Sydelin.Tests.UpdaterTests.Flash(0x1000, 16));
             });
         }
 

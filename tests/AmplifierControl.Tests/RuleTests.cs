@@ -8,10 +8,8 @@ using Xunit;
 namespace AmplifierControl.Tests
 {
     /// <summary>The rules the Auto and Front Panel jobs rest on.</summary>
-    public class RuleTests : IDisposable
+    public class RuleTests
     {
-        public void Dispose() => Priv.RunFinalizers();
-
         static readonly Type QueryType = typeof(Form1).GetNestedType("Query", System.Reflection.BindingFlags.NonPublic);
 
         static object Query(params object[] args) => Activator.CreateInstance(QueryType, args);

@@ -82,20 +82,30 @@ namespace Sydelin.Tests
         }
 
         [Theory]
-        [InlineData(":10100000404142434445464748494A4B4C4D4E4F68", "Query Successful|Loading Hex File Complete|Erase Complete|Programming Complete|Verify completed ok|Device Successfully Reset")]
         [InlineData(":10100000404142434445464748494A4B4C4D4E4F69", "Query Successful|Load Failed: Checksum error in the hex file.")]
         [InlineData(":10900000404142434445464748494A4B4C4D4E4FE8", "Query Successful|Loading Hex File Complete|Erase Complete|Programming Complete|Verify Failed")]   // past the stand-in's 32 KB flash
         public void UpdateStartRunsTheSteps(string record, string steps)
         {
-            string[] all = "Query Successful|Loading Hex File Complete|Erase Complete|Programming Complete|Verify completed ok|Device Successfully Reset|Load Failed: Checksum error in the hex file.|Verify Failed".Split('|');
-            string file = Path.Combine(Path.GetTempPath(), "sydelin-test.hex");
-            File.WriteAllLines(file, new[] { record, ":00000001FF" });
             var c = new Connection_RS422();
             c.Open(Port);
             c.Query("BOOTLOAD_LKWS");
             c.Close();
             var lbx = new ListBox();
             var upd = new UpdaterRS422(Port, lbx, new ProgressBar(), () => { }, () => { }, () => { });
+            Assert.Equal(steps.Split('|'), RunUpdate(record, lbx, upd.UpdateStart, steps.Split('|').Last()));
+            upd.Dispose();
+            c.Open(Port);
+            c.QueryEx(new byte[] { 9, 1, 0, 0, 0 });   // RESET leaves the bootloader
+            c.Close();
+        }
+
+        /// <summary>Runs start() with a hex file of the one record, playing the user in the Open dialog, until
+        /// the list box shows the last step; returns the steps shown.</summary>
+        public static string[] RunUpdate(string record, ListBox lbx, Action start, string last)
+        {
+            string[] all = "Query Successful|Loading Hex File Complete|Erase Complete|Programming Complete|Verify completed ok|Device Successfully Reset|Load Failed: Checksum error in the hex file.|Verify Failed".Split('|');
+            string file = Path.Combine(Path.GetTempPath(), "sydelin-test.hex");
+            File.WriteAllLines(file, new[] { record, ":00000001FF" });
             var dialog = new System.Windows.Forms.Timer { Interval = 50 };
             dialog.Tick += (s, e) =>   // plays the user in the Open dialog
             {
@@ -112,24 +122,27 @@ namespace Sydelin.Tests
             dialog.Start();
             try
             {
-                upd.UpdateStart();
-                Pump(lbx, steps.Split('|').Last());
+                start();
+                Pump(lbx, last);
                 Pump(lbx, null, 1500);
-                Assert.Equal(steps.Split('|'), lbx.Items.Cast<string>().Where(all.Contains));
+                return lbx.Items.Cast<object>().Select(i => i.ToString()).Where(all.Contains).ToArray();
             }
             finally
             {
                 dialog.Dispose();
-                upd.Dispose();
             }
+        }
+
+        /// <summary>Reads n bytes of the stand-in's flash at address over the RS-422 link, and leaves the bootloader.</summary>
+        public static byte[] Flash(int address, int n)
+        {
+            var c = new Connection_RS422();
             c.Open(Port);
-            if (record.EndsWith("68"))
-            {
-                c.Query("BOOTLOAD_LKWS");
-                Assert.Equal(FakePort.Hex("40 41 42 43 44 45 46 47 48 49 4A 4B 4C 4D 4E 4F"), c.QueryEx(new byte[] { 1, 16, 0x00, 0x10, 0x00 }).Skip(5).Take(16));
-            }
-            c.QueryEx(new byte[] { 9, 1, 0, 0, 0 });   // RESET leaves the bootloader
+            c.Query("BOOTLOAD_LKWS");
+            byte[] r = c.QueryEx(new byte[] { 1, (byte)n, (byte)address, (byte)(address >> 8), (byte)(address >> 16) }).Skip(5).Take(n).ToArray();
+            c.QueryEx(new byte[] { 9, 1, 0, 0, 0 });
             c.Close();
+            return r;
         }
 
         static System.Collections.Generic.IEnumerable<Control> Descendants(Control c)
