@@ -92,8 +92,15 @@ namespace Sydelin.Tests
             c.Close();
             var lbx = new ListBox();
             var upd = new UpdaterRS422(Port, lbx, new ProgressBar(), () => { }, () => { }, () => { });
-            Assert.Equal(steps.Split('|'), RunUpdate(record, lbx, upd.UpdateStart, steps.Split('|').Last()));
-            upd.Dispose();
+            string[] expected = steps.Split('|');
+            try
+            {
+                Assert.Equal(expected, RunUpdate(record, lbx, upd.UpdateStart, expected.Last()));
+            }
+            finally
+            {
+                upd.Dispose();   // its worker thread would otherwise keep the runner alive
+            }
             c.Open(Port);
             c.QueryEx(new byte[] { 9, 1, 0, 0, 0 });   // RESET leaves the bootloader
             c.Close();
