@@ -257,7 +257,7 @@ namespace Sydelin
 
                 while (in_str.Length % 4 != 0)
                 {
-                    in_str = in_str + "A";
+                    in_str = in_str + "=";
                 }
 
                 int in_len;

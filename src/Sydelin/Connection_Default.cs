@@ -23,7 +23,7 @@ namespace Sydelin
             if(disposing)
             {
             }
-            if (!disposed)
+            if (disposing && !disposed)
             {
                 Close();
                 if(PortConn != null) PortConn.Dispose();
@@ -70,6 +70,7 @@ namespace Sydelin
                         }
                         if(! Attached())
                         {
+                            Close();
                             continue;
                         }
                         string inst = Query("*IDN?");

@@ -45,6 +45,7 @@ namespace Sydelin
         void load() {
             try {
                 var gpibAdaptor = new Board(0);
+                gpibAdaptor.Dispose();
             }
             catch (ArgumentException ex) {
                 Debug("load: Library not found: " + ex.Message);
@@ -90,8 +91,8 @@ namespace Sydelin
             }
 
             for (int adaptorIndex = 0; adaptorIndex <= 10; adaptorIndex++) {
+                Board gpibAdaptor = null;
                 try {
-                    Board gpibAdaptor;
                     try {
                         gpibAdaptor = new Board(adaptorIndex);
 
@@ -128,6 +129,7 @@ namespace Sydelin
                 }
                 catch (Exception ex) {
                     Debug("Exception: " + ex.Message);
+                    gpibAdaptor?.Dispose();
                     if (ex.Message == "GPIB bus error") {
                         // this error happens when no other devices are present
                     }
@@ -307,7 +309,8 @@ namespace Sydelin
 
         public override bool Close() {
             Debug("Close");
-
+            bool locked = false;
+            GpibAccess.TryEnter(locktimeout, ref locked);
 
             if (GpibDevice is not null)
                 GpibDevice.Dispose();
@@ -316,6 +319,8 @@ namespace Sydelin
             if (GpibBoard is not null)
                 GpibBoard.Dispose();
             GpibBoard = null;
+            if (locked)
+                GpibAccess.Exit();
 
             Debug("Close done");
             return true;
@@ -692,7 +697,7 @@ namespace Sydelin
                 Debug("Trigger: failure: " + ex.Message);
                 if (locked)
                     GpibAccess.Exit();
-
+                return "Error: " + ex.Message;
             }
             return "TRIGGER OK";
         }
@@ -937,7 +942,7 @@ namespace Sydelin
                     error_message = error_message + "Ques. Events = " + message;
                     int iChkBits = 0;
                     try {
-                        iChkBits = int.Parse(message);
+                        iChkBits = int.Parse(message.Split(';')[0]);
                     }
                     catch {
                     }
@@ -964,7 +969,6 @@ namespace Sydelin
 
 
                 GpibAccess.Exit();
-                error_message = "";
                 return false;
             }
             catch (Exception ex) {

@@ -113,34 +113,43 @@ namespace Sydelin
 
             retVal = "";
 
-            do
+            try
             {
-                // Always "flush" any old data off the port before we send anything.
-                PortConn.Flush();
-
-                Debug("Query: " + str);
-                if (WritePacket(ref str) == true)
+                do
                 {
-                    if (ReadPacket(ref retVal))
+                    // Always "flush" any old data off the port before we send anything.
+                    PortConn.Flush();
+
+                    Debug("Query: " + str);
+                    if (WritePacket(ref str) == true)
+                    {
+                        if (ReadPacket(ref retVal))
+                        {
+                            Lock.Leave(name);
+                            Debug("Query: " + retVal);
+                            return retVal;
+                        }
+                    }
+                    else
                     {
                         Lock.Leave(name);
-                        Debug("Query: " + retVal);
-                        return retVal;
+                        return "Error: sending";
                     }
-                }
-                else
-                {
-                    Lock.Leave(name);
-                    return "Error: sending";
-                }
-                numRetries++; // Let's try again...
-                try
-                {
-                    System.Threading.Thread.Sleep(20 /* msec */);
-                }
-                catch (System.Threading.ThreadInterruptedException) { }
+                    numRetries++; // Let's try again...
+                    try
+                    {
+                        System.Threading.Thread.Sleep(20 /* msec */);
+                    }
+                    catch (System.Threading.ThreadInterruptedException) { }
 
-            } while (numRetries < 1);
+                } while (numRetries < 1);
+            }
+            catch (Exception ex)
+            {
+                Lock.Leave(name);
+                Debug("Query: Error: " + ex.Message);
+                return "Error: comms failure";
+            }
 
             Lock.Leave(name);
             return "Error: waiting for receive";
@@ -203,10 +212,10 @@ namespace Sydelin
 
                 // calculate checksum from the message string
                 checksum = 0;
-                for (int i = 0; i <= resp.response_length - 1; i++)
+                for (int i = 0; i <= Math.Min((int)resp.response_length, MAX_MSG_LENGTH) - 1; i++)
                     checksum += buffer[7 + i];
                 // correct conversion to ASCII
-                str = Encode.GetString(buffer, 7, resp.response_length);
+                str = Encode.GetString(buffer, 7, Math.Min((int)resp.response_length, MAX_MSG_LENGTH));
 
                 if (resp.protocol_version != CMD_PROTOCOL_STDRESP)
                 {

@@ -62,7 +62,7 @@ namespace Sydelin
         {
             try
             {
-                Thread.CurrentThread.Name="TcpCallback";
+                if(Thread.CurrentThread.Name==null) Thread.CurrentThread.Name="TcpCallback";
                 Socket s = (Socket)ar.AsyncState;
                 if(s.Connected)
                 {
@@ -214,7 +214,7 @@ namespace Sydelin
            if(skt!=null && skt.Connected)
             {
                 byte [] Data = new byte [128];
-                SocketFlags flags = SocketFlags.Partial;
+                SocketFlags flags = SocketFlags.None;
                 skt.ReceiveTimeout=1;
                 int available;
                 try
@@ -246,10 +246,10 @@ namespace Sydelin
                     {
                         rc = skt.Receive(Data,Offset+ReadCount,Data.Length-Offset-ReadCount,SocketFlags.None);
                         ReadCount +=  rc;
-                        if(ReadCount < 1 || Data[ReadCount-1] != '\n') Thread.Sleep(10);
+                        if(ReadCount < 1 || Data[Offset+ReadCount-1] != '\n') Thread.Sleep(10);
                     }
-                    while(rc>0 && Data[ReadCount] !=0 && skt.Available>0);
-                    Debug("Read: " + Encoding.ASCII.GetString(Data,0,ReadCount).Trim(trimchars));
+                    while(rc>0 && Offset+ReadCount < Data.Length && Data[Offset+ReadCount] !=0 && skt.Available>0);
+                    Debug("Read: " + Encoding.ASCII.GetString(Data,Offset,ReadCount).Trim(trimchars));
                     return(ReadCount);
                 }
                 Debug("Read: Socket not connected");

@@ -708,7 +708,9 @@ namespace Sydelin
                     throw (new Exception("Could not open file"));
                 }
 
-                /* Parse the hex file. */
+                /* Blank the regions, then parse the hex file. */
+                for (int i = 0; i <= memoryRegionsDetected - 1; i++)
+                    MemoryRegions[i].Allocate();
                 bool hex_end_of_file_recordseen = false;
                 while (reader.EndOfStream == false & hex_end_of_file_recordseen == false)
                 {
@@ -971,7 +973,7 @@ namespace Sydelin
                             }
                             hexfilebuffer_address += 1;
                         }
-                        if (region.Type == MemType.MEMORY_REGION_PROGRAM_MEM & (current_address) < 2048) // don't overwrite self
+                        if (region.Type == MemType.MEMORY_REGION_PROGRAM_MEM & (cmd_to_send.Address) < 2048) // don't overwrite self
                         {
                             blank_block = true;
                         }

@@ -59,15 +59,20 @@ namespace Sydelin.Tests
             Assert.Equal(ReturnCodes.S_ERROR, amp.Open(null));
         }
 
-        [Fact]
-        public void DisplayDecodesEveryChunkAndPadding()
+        [Theory]
+        [InlineData(false)]
+        [InlineData(true)]   // chunks sent without their '=' padding
+        public void DisplayDecodesEveryChunkAndPadding(bool unpadded)
         {
             var c = new ScriptedConnection();
             c.Replies["DISP_BUF"] = "OK";
             var expected = new byte[512];
             new Random(7).NextBytes(expected);
             for (int i = 0; i < 16; i++)
-                c.Replies["DISP_BUF? " + i] = Convert.ToBase64String(expected, i * 32, 32);
+            {
+                string chunk = Convert.ToBase64String(expected, i * 32, 32);
+                c.Replies["DISP_BUF? " + i] = unpadded ? chunk.TrimEnd('=') : chunk;
+            }
             Assert.Equal(expected, ScriptedConnection.Attach(c).Display);
         }
 

@@ -9,6 +9,7 @@ namespace Sydelin.Tests
     {
         public List<byte> Written = new List<byte>();
         public Queue<byte> Incoming = new Queue<byte>();
+        public bool Unplugged;   // Read throws, as a port whose device has gone
         public List<string> Enumerate() { return new List<string>(); }
         public ReturnCodes Open(string deviceName) { return ReturnCodes.S_FULL; }
         public bool Close() { return true; }
@@ -17,6 +18,7 @@ namespace Sydelin.Tests
         public void Flush() { }
         public int Read(ref byte[] Data, int offset, int Length, int Timeout)
         {
+            if (Unplugged) throw new System.IO.IOException("device gone");
             int n = 0;
             while (n < Length && Incoming.Count > 0) Data[offset + n++] = Incoming.Dequeue();
             return n;

@@ -1,5 +1,11 @@
 using System;
+using System.Collections.Generic;
+using System.IO;
 using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Text;
+using System.Threading;
 using Sydelin;
 using Xunit;
 
@@ -126,6 +132,66 @@ namespace Sydelin.Tests
             Assert.Contains("CIC", (string)gpib.Status());
             Assert.Equal("TRIGGER OK", gpib.Trigger());
             Assert.Equal("Error: Not connected to GPIB", Open(Tcp).InterfaceClear());
+        }
+
+        [Fact]
+        public void TcpReadOfAReplyThatFillsTheBuffer()
+        {
+            var device = new TcpListener(IPAddress.Parse("127.0.0.4"), 9761);
+            device.Start();
+            var port = new Port_TCP();
+            try
+            {
+                Assert.Equal(ReturnCodes.S_FULL, port.Open("TCP_127.0.0.4:9761"));
+                using (Socket s = device.AcceptSocket())
+                {
+                    s.Send(Encoding.ASCII.GetBytes("1.0\n"));
+                    byte[] buffer = new byte[4];
+                    Assert.Equal(4, port.Read(ref buffer, 0, 4, 1000));
+                    Assert.Equal("1.0\n", Encoding.ASCII.GetString(buffer));
+                }
+            }
+            finally
+            {
+                port.Close();
+                device.Stop();
+            }
+        }
+
+        [Fact]
+        public void GpibCheckReportsTheDevicesErrors()
+        {
+            // A device on the NI-488.2 stand-in's link whose status byte shows a command error.
+            var replies = new Dictionary<string, string> { ["GPIB_MODE?"] = "0", ["*STB?"] = "32", ["*ESR?"] = "32", ["SYST:ERR?"] = "-100,Command Error" };
+            var device = new TcpListener(IPAddress.Loopback, 0);
+            device.Start();
+            new Thread(() =>
+            {
+                using (TcpClient c = device.AcceptTcpClient())
+                {
+                    var reader = new StreamReader(c.GetStream());
+                    string line;
+                    while ((line = reader.ReadLine()) != null)
+                        if (replies.TryGetValue(line, out string r))
+                            c.GetStream().Write(Encoding.ASCII.GetBytes(r + "\n"), 0, r.Length + 1);
+                }
+            }) { IsBackground = true }.Start();
+            string standIn = Environment.GetEnvironmentVariable("NI4882_STANDIN");
+            Environment.SetEnvironmentVariable("NI4882_STANDIN", "127.0.0.1:" + ((IPEndPoint)device.LocalEndpoint).Port);
+            var gpib = new Connection_GPIB();
+            try
+            {
+                Assert.Equal(ReturnCodes.S_FULL, gpib.Open(Gpib));
+                string error = null;
+                Assert.False(gpib.Check(ref error));
+                Assert.Equal("Command Error : -100,Command Error\r\n", error);
+            }
+            finally
+            {
+                gpib.Close();
+                Environment.SetEnvironmentVariable("NI4882_STANDIN", standIn);
+                device.Stop();
+            }
         }
     }
 }

@@ -49,6 +49,17 @@ namespace Sydelin.Tests
         }
 
         [Fact]
+        public void QueryThatThrowsLeavesTheLock()
+        {
+            var p = new FakePort { Unplugged = true };
+            var c = FakePort.Attach(new Connection_USB(), p);
+            Assert.Equal("Error: comms failure", c.Query("*IDN?"));
+            p.Unplugged = false;
+            p.Feed(Report(2, 2, "AMP"));
+            Assert.Equal("AMP", c.Query("*IDN?"));
+        }
+
+        [Fact]
         public void CommandTextOver58IsNotSent()
         {
             var p = new FakePort();

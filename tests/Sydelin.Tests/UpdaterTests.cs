@@ -106,6 +106,33 @@ namespace Sydelin.Tests
             c.Close();
         }
 
+        [Fact]
+        public void StepsProgramOnlyTheLastFileAndNotTheBootloaderArea()
+        {
+            var c = new Connection_RS422();
+            c.Open(Port);
+            c.Query("BOOTLOAD_LKWS");
+            c.Close();
+            var lbx = new ListBox();
+            var upd = new UpdaterRS422(Port, lbx, new ProgressBar(), () => { }, () => { }, () => { });
+            try
+            {
+                RunUpdate("", lbx, () => upd.QueryStart(), "Query Successful");
+                RunUpdate(":10100000404142434445464748494A4B4C4D4E4F68", lbx, () => upd.OpenHexFile(), "Loading Hex File Complete");
+                lbx.Items.Clear();
+                // the second file: data in the last block below 2048, the bootloader's own
+                RunUpdate(":1007F000404142434445464748494A4B4C4D4E4F81", lbx, () => upd.OpenHexFile(), "Loading Hex File Complete");
+                RunUpdate("", lbx, () => upd.EraseDevice(), "Erase Complete");
+                Assert.Contains("Programming Complete", RunUpdate("", lbx, () => upd.ProgramVerify(), "Verify completed ok"));
+            }
+            finally
+            {
+                upd.Dispose();
+            }
+            Assert.All(Flash(0x1000, 16), b => Assert.Equal(0xFF, b));
+            Assert.All(Flash(0x7F0, 16), b => Assert.Equal(0xFF, b));
+        }
+
         /// <summary>Runs start() with a hex file of the one record, playing the user in the Open dialog, until
         /// the list box shows the last step; returns the steps shown.</summary>
         public static string[] RunUpdate(string record, ListBox lbx, Action start, string last)
