@@ -87,13 +87,13 @@ namespace AmplifierControl
             {
                 if (_lbxAmpDevice != null)
                 {
-                    _lbxAmpDevice.SelectedIndexChanged -= (_, __) => AmpChangeDevice();
+                    _lbxAmpDevice.SelectedIndexChanged -= AmpChangeDevice;
                 }
 
                 _lbxAmpDevice = value;
                 if (_lbxAmpDevice != null)
                 {
-                    _lbxAmpDevice.SelectedIndexChanged += (_, __) => AmpChangeDevice();
+                    _lbxAmpDevice.SelectedIndexChanged += AmpChangeDevice;
                 }
             }
         }
@@ -110,13 +110,13 @@ namespace AmplifierControl
             {
                 if (_btnAmpScan != null)
                 {
-                    _btnAmpScan.Click -= (_, __) => UpdateAdaptors();
+                    _btnAmpScan.Click -= UpdateAdaptors;
                 }
 
                 _btnAmpScan = value;
                 if (_btnAmpScan != null)
                 {
-                    _btnAmpScan.Click += (_, __) => UpdateAdaptors();
+                    _btnAmpScan.Click += UpdateAdaptors;
                 }
             }
         }

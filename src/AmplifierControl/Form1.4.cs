@@ -332,7 +332,7 @@ namespace AmplifierControl
 
 			lbxAmpDevice.Items.Clear();
 			slist = amp.Enumerate();
-			System.Console.WriteLine("Found " + slist.Count + " devices");
+			System.Console.WriteLine("Found " + (slist?.Count ?? 0) + " devices");
 			if (slist != null) {
 				foreach (string s in slist) {
 					if (s != null) {
@@ -774,7 +774,7 @@ namespace AmplifierControl
 		private void btnAmpUpdate_Click(System.Object sender, System.EventArgs e)
 		{
 			AmpUpdateEnter();
-			upd.UpdateStart();
+			upd?.UpdateStart();
 		}
 
 		private void btnAmpBootload_Click(System.Object sender, System.EventArgs e)
@@ -792,6 +792,7 @@ namespace AmplifierControl
 			amp.Close();
 			if (upd != null) {
 				upd.Dispose();
+				upd = null;
 			}
 			if (lbxAmpDevice.SelectedItem != null) {
 				if (amp.AdaptorName().StartsWith("USB")) {

@@ -171,8 +171,11 @@ namespace AmplifierControl {
                 serPollTime++;
             }
 
-            foreach (var q in autoQueries) {
-                if (!q.Update(amp)) {
+            for (int i = 0; i < autoQueries.Count; i++) {
+                Query q = autoQueries[i];      // a copy: Query is a struct, so store back what Update changes
+                bool ok = q.Update(amp);
+                autoQueries[i] = q;
+                if (!ok) {
                     if (cbxAmpAutoErrorBehaviour.Checked) {
                         amp.Close();
                         lbxAmpDevice.BackColor = SystemColors.Control;
@@ -390,7 +393,7 @@ namespace AmplifierControl {
         {
             Graphics g = e.Graphics;
             string text;
-            Font font = new Font("Arial", 8, FontStyle.Regular);
+            using Font font = new Font("Arial", 8, FontStyle.Regular);
             var col = 0;
             var row = 0;
             var idx = 0;
@@ -594,13 +597,21 @@ namespace AmplifierControl {
                 switch (AmpMode) {
                     case AmpModeEnum.MODE_TEXT:
                         {
-                            autoread_success = AutoReadText();
+                            try {
+                                if (!ExitApp) autoread_success = (bool)Invoke(new Func<bool>(AutoReadText));
+                            } catch (ThreadInterruptedException) {
+                                // the wake-up call, or the close: stop waiting for the pass
+                            }
                             break;
                         }
 
                     case AmpModeEnum.MODE_PANEL:
                         {
-                            autoread_success = AutoReadPanel();
+                            try {
+                                if (!ExitApp) autoread_success = (bool)Invoke(new Func<bool>(AutoReadPanel));
+                            } catch (ThreadInterruptedException) {
+                                // the wake-up call, or the close: stop waiting for the pass
+                            }
                             break;
                         }
 
@@ -750,7 +761,7 @@ namespace AmplifierControl {
             Graphics g = e.Graphics;
 
             g.SmoothingMode = SmoothingMode.AntiAlias;
-            var MyFont = new Font("Arial", (float)20, FontStyle.Italic);
+            using var MyFont = new Font("Arial", (float)20, FontStyle.Italic);
 
             g.DrawString(panelmanuf, MyFont, panelink.Brush, (float)(trim + edgecut), (float)(h - trim - edgecut));
 
@@ -863,7 +874,7 @@ namespace AmplifierControl {
         {
             GraphicsState savestate = g.Save();
 
-            var bob = new Matrix();
+            using var bob = new Matrix();
             bob.RotateAt(rotation, new PointF(x, y), MatrixOrder.Append);
             g.Transform = bob;
 
@@ -932,8 +943,8 @@ namespace AmplifierControl {
             int height = pbxAmpStatusPicture.Height - 6;
             int width = pbxAmpStatusPicture.Width;
             Graphics g = e.Graphics;
-            Font font9 = new Font("Arial", 10, FontStyle.Italic);
-            Font font = new Font("Arial", 6, FontStyle.Regular);
+            using Font font9 = new Font("Arial", 10, FontStyle.Italic);
+            using Font font = new Font("Arial", 6, FontStyle.Regular);
 
             e.Graphics.SmoothingMode = SmoothingMode.AntiAlias;
             DrawText(g, "Current", font, 0, 48, 20, 50);
@@ -989,7 +1000,7 @@ namespace AmplifierControl {
 
         private void ListTypes(object sender, EventArgs e)
         {
-            tbxAmpList.Text = amp.Properties().ToArray().ToString();
+            tbxAmpList.Text = String.Join(", ", amp.Properties().ToArray());
         }
 
         private void UpdateAdaptors(object sender, EventArgs e)

@@ -35,7 +35,8 @@ namespace AmplifierControl.Tests
     class Scripted : Connection_Default
     {
         public Dictionary<string, string> R = new Dictionary<string, string> { ["*TST?"] = "1" };
-        public override string Query(string s) => R.TryGetValue(s, out var r) ? r : "Error: UNRECOGNISED COMMAND";
+        public List<string> Asked = new List<string>();
+        public override string Query(string s) { Asked.Add(s); return R.TryGetValue(s, out var r) ? r : "Error: UNRECOGNISED COMMAND"; }
     }
 
     /// <summary>
@@ -105,12 +106,11 @@ namespace AmplifierControl.Tests
 
         void Tab(string name) => form.tcAmpMode.SelectedTab = form.tcAmpMode.TabPages[name];
 
-        /// <summary>Waits for the auto thread. Only pump, for a timer, where it sleeps: it touches the controls
-        /// from its own thread, and Mono's painting on this one can race with that.</summary>
-        static void Until(Func<bool> ok, bool pump = false)
+        /// <summary>Waits for the auto thread, pumping: it runs each pass on this, the form's, thread.</summary>
+        static void Until(Func<bool> ok)
         {
             var sw = Stopwatch.StartNew();
-            while (!ok() && sw.ElapsedMilliseconds < 20000) { if (pump) Application.DoEvents(); Thread.Sleep(20); }
+            while (!ok() && sw.ElapsedMilliseconds < 20000) { Application.DoEvents(); Thread.Sleep(20); }
             Assert.True(ok());
         }
 
@@ -168,7 +168,7 @@ namespace AmplifierControl.Tests
                     b.PerformClick();
                     Assert.Equal("", form.tbxAmpResponse.Text);     // "" = done, else "Error: ..."
                 }
-                Until(() => form.tbxAmpStatus.Text != "" && !form.tbxAmpStatus.Text.StartsWith("Error"), pump: true);
+                Until(() => form.tbxAmpStatus.Text != "" && !form.tbxAmpStatus.Text.StartsWith("Error"));
             });
         }
 
@@ -223,6 +223,8 @@ namespace AmplifierControl.Tests
                 Assert.Equal("*IDN? - identification: maker,model,serial,version", Help(form.btnHelp).tbxResponse.Lines[0]);
                 Assert.Contains("BOOTLOAD_LKWS", Help(form.btnHelpList).tbxResponse.Lines);
                 Assert.Equal("SCALE_FWD_OPW x - forward scale", Help(form.btnHelpInternal).tbxResponse.Lines[0]);
+                form.Call("ListTypes", form.btnAmpList, EventArgs.Empty);     // the debug tab's list (the start drops that tab)
+                Assert.Contains("Identification, ", form.tbxAmpList.Text);
             });
         }
 
@@ -267,6 +269,24 @@ namespace AmplifierControl.Tests
                 form = null;
                 S.Default.Reload();
                 Assert.Equal(200, S.Default.UpdateRate);
+            });
+        }
+
+        [Fact]
+        public void AutoSkipsUnsupportedQueriesAndWritesOnTheFormsThread()
+        {
+            Job(() =>
+            {
+                Start();
+                Choose("TCP_127.0.9.1");
+                var conn = new Scripted { R = { ["*TST?"] = "1", ["POWER?"] = "12.5" } };
+                form.Get<Amplifier>("amp").With(conn);
+                Thread writer = null;
+                form.tbxAmpPower.TextChanged += (s, e) => writer = Thread.CurrentThread;
+                Tab("tabAmpAuto");
+                Until(() => conn.Asked.Count(q => q == "POWER?") >= 3);
+                Assert.Equal(1, conn.Asked.Count(q => q == "*IDN?"));     // unsupported: asked once only
+                Assert.Same(Thread.CurrentThread, writer);
             });
         }
 
@@ -345,6 +365,10 @@ namespace AmplifierControl.Tests
                 Tab("tabAmpUpdate");
                 Assert.Equal("Query Successful|Loading Hex File Complete|Erase Complete|Programming Complete|Verify completed ok|Device Successfully Reset".Split('|'),
                     Sydelin.Tests.UpdaterTests.RunUpdate(":10100000404142434445464748494A4B4C4D4E4F68", form.lbxAmpUpdateListbox, form.btnAmpUpdate.PerformClick, "Device Successfully Reset"));
+                form.lbxAmpDevice.Items.Add("TCP_127.0.9.9:9761");      // neither USB nor COM: no updater, and not the old one
+                Choose("TCP_127.0.9.9");
+                form.btnAmpUpdate.PerformClick();
+                Assert.Null(form.Get<Updater>("upd"));
                 form.btnAmpUpdateStop.PerformClick();
                 Assert.Equal(Enumerable.Range(0x40, 16).Select(i => (byte)i), Sydelin.Tests.UpdaterTests.Flash(0x1000, 16));
             });
