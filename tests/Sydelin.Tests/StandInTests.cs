@@ -159,7 +159,7 @@ namespace Sydelin.Tests
         }
 
         [Fact]
-        public void GpibCheckReportsTheDevicesErrors()
+        public void GpibCheckAndTriggerReportTheDevicesErrors()
         {
             // A device on the NI-488.2 stand-in's link whose status byte shows a command error.
             var replies = new Dictionary<string, string> { ["GPIB_MODE?"] = "0", ["*STB?"] = "32", ["*ESR?"] = "32", ["SYST:ERR?"] = "-100,Command Error" };
@@ -171,7 +171,7 @@ namespace Sydelin.Tests
                 {
                     var reader = new StreamReader(c.GetStream());
                     string line;
-                    while ((line = reader.ReadLine()) != null)
+                    while ((line = reader.ReadLine()) != null && line != "QUIT")
                         if (replies.TryGetValue(line, out string r))
                             c.GetStream().Write(Encoding.ASCII.GetBytes(r + "\n"), 0, r.Length + 1);
                 }
@@ -185,6 +185,9 @@ namespace Sydelin.Tests
                 string error = null;
                 Assert.False(gpib.Check(ref error));
                 Assert.Equal("Command Error : -100,Command Error\r\n", error);
+                // a device that goes away makes the trigger's bus call fail
+                ((NationalInstruments.NI4882.Device)typeof(Connection_GPIB).GetField("GpibDevice", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(gpib)).Write("QUIT");
+                Assert.StartsWith("Error: ", gpib.Trigger());
             }
             finally
             {
