@@ -53,6 +53,7 @@ Public Class GPIBConnection
         ' constructor.
         Try
             Dim testboard As New Board(0)
+            testboard.Dispose()
         Catch ex As ArgumentException
         Catch ex As TypeInitializationException
         Catch ex As GpibException
@@ -91,40 +92,41 @@ Public Class GPIBConnection
         Do
             If Not BoardTestError Then
                 Try
-                    Dim testboard As New Board(i)
+                    ' Using disposes the probe board on every path, a skipped board included.
+                    Using testboard As New Board(i)
 
-                    'check if adaptor actually exists
-                    testboard.SendInterfaceClear()
-                    ' A board that cannot act as system controller is treated as absent.
-                    If testboard.IsSystemController = False Then Throw New Exception("Could not get CIC status")
+                        'check if adaptor actually exists
+                        testboard.SendInterfaceClear()
+                        ' A board that cannot act as system controller is treated as absent.
+                        If testboard.IsSystemController = False Then Throw New Exception("Could not get CIC status")
 
-                    'set timings
-                    testboard.IOTimeout = TimeoutValue.T10s
-                    testboard.EndOfStringCharacter = &HA   '&HA is LF
-                    testboard.SetEndOnWrite = True
-                    testboard.TerminateReadOnEndOfString = True
+                        'set timings
+                        testboard.IOTimeout = TimeoutValue.T10s
+                        testboard.EndOfStringCharacter = &HA   '&HA is LF
+                        testboard.SetEndOnWrite = True
+                        testboard.TerminateReadOnEndOfString = True
 
-                    'we found a board (index i)
-                    ' The board entry is added before listeners are searched, so a board with no
-                    ' listeners still appears as GPIB.n. Example: board 0 with listeners at 3 and
-                    ' 9 gives GPIB.0, GPIB.0.3, GPIB.0.9.
-                    Enumerate.Add("GPIB." + i.ToString)
-                    count += 1
-                    Debug("Enumerate: found board: " + i.ToString)
+                        'we found a board (index i)
+                        ' The board entry is added before listeners are searched, so a board with no
+                        ' listeners still appears as GPIB.n. Example: board 0 with listeners at 3 and
+                        ' 9 gives GPIB.0, GPIB.0.3, GPIB.0.9.
+                        Enumerate.Add("GPIB." + i.ToString)
+                        count += 1
+                        Debug("Enumerate: found board: " + i.ToString)
 
-                    'look for listeners
-                    Dim list As AddressCollection = testboard.FindListeners()
-                    If list.Count > 0 Then
-                        For Each addr As Address In list
-                            Enumerate.Add("GPIB." + i.ToString + "." + addr.PrimaryAddress.ToString)
-                            Debug("Enumerate: found device: " + addr.PrimaryAddress.ToString)
-                            count += 1
-                        Next
+                        'look for listeners
+                        Dim list As AddressCollection = testboard.FindListeners()
+                        If list.Count > 0 Then
+                            For Each addr As Address In list
+                                Enumerate.Add("GPIB." + i.ToString + "." + addr.PrimaryAddress.ToString)
+                                Debug("Enumerate: found device: " + addr.PrimaryAddress.ToString)
+                                count += 1
+                            Next
 
-                    Else
-                        Throw New Exception("No devices found")
-                    End If
-                    testboard.Dispose()
+                        Else
+                            Throw New Exception("No devices found")
+                        End If
+                    End Using
                 Catch ex As Exception
                     If ex.Message = "GPIB bus error" Then
                         'bus error: try the next board
@@ -544,6 +546,7 @@ Public Class GPIBConnection
             GPIBAccess.Exit()
         Catch ex As Exception
             If lockflag = True Then GPIBAccess.Exit()
+            Return "Error: " + ex.Message
         End Try
         Return "TRIGGER OK"
     End Function
@@ -763,7 +766,9 @@ Public Class GPIBConnection
                 message = formatstr(GpibDevice.ReadString())
                 error_message = error_message + "Ques. Events = " + message
                 Try
-                    ques = Integer.Parse(message)
+                    ' The joined reply holds the three answers separated by ";"; the first is the
+                    ' questionable event register.
+                    ques = Integer.Parse(message.Split(";"c)(0))
                 Catch ex As Exception
 
                 End Try
@@ -783,14 +788,14 @@ Public Class GPIBConnection
                 End If
             End If
 
-            ' Both paths release the lock before returning; the Boolean carries the result.
+            ' Both paths release the lock before returning; the Boolean carries the result, and a
+            ' failed check hands back the error text collected above.
             If SynthError = False Then
                 GPIBAccess.Exit()
                 error_message = ""
                 Return True
             Else
                 GPIBAccess.Exit()
-                error_message = ""
                 Return False
             End If
 

@@ -75,7 +75,7 @@ Public Class RS422Connection
         Dim port_str As String
         Debug("Enumerate:")
         Cursor.Current = Cursors.WaitCursor
-        thread_lock.Wait(thread_timeout)
+        Dim locked As Boolean = thread_lock.Wait(thread_timeout)
         For Each port_str In My.Computer.Ports.SerialPortNames
             Debug("Found port:" & port_str)
             ReDim Preserve strs(index)
@@ -83,7 +83,7 @@ Public Class RS422Connection
             index += 1
         Next
         Cursor.Current = Cursors.Default
-        thread_lock.Release()
+        If locked Then thread_lock.Release()
         Debug("Enumerate done")
         Return strs
     End Function
@@ -117,7 +117,9 @@ Public Class RS422Connection
 
     Function Close() As Boolean
         Debug("Close:")
-        thread_lock.Wait(thread_timeout)
+        ' Query and Command call Close while they hold the lock; the wait then fails after the
+        ' timeout, the port is closed anyway, and only a lock taken here is released.
+        Dim locked As Boolean = thread_lock.Wait(thread_timeout)
 
         If port_obj IsNot Nothing Then
             Debug("Close: closing and disposing")
@@ -127,7 +129,7 @@ Public Class RS422Connection
             Debug("Close: not open")
         End If
         port_open = False
-        thread_lock.Release()
+        If locked Then thread_lock.Release()
         Debug("Close: done")
         Return True
     End Function
@@ -305,7 +307,7 @@ Public Class RS422Connection
             idx += 1
 
             port_obj.NewLine = ChrW(&H4)
-            For i As Integer = 0 To idx
+            For i As Integer = 0 To idx - 1
                 port_obj.BaseStream.WriteByte(send_pkt(i))
             Next
             s = "QueryEx: Sent data: "

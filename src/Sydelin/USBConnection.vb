@@ -66,13 +66,14 @@ Public Class USBConnection
     Private WriteHandleToUSBDevice As Microsoft.Win32.SafeHandles.SafeFileHandle
     Private DevicePath As String
     Private textEncoding As Encoding
-    Private noverlapped As NativeOverlapped
+    Private noverlapped(0) As NativeOverlapped
     Private iocomplete As WaitHandle
     Private iocompletesafe As Microsoft.Win32.SafeHandles.SafeWaitHandle
     Private threadlock As New System.Threading.SemaphoreSlim(1)
     Private threadtimeout As Integer
     Private pINBuffer As IntPtr = IntPtr.Zero
     Private InBuffer(MAX_PKT_LENGTH - 1) As Byte
+    Private OutBuffer(MAX_PKT_LENGTH - 1) As Byte
 
     ''' <summary>
     ''' 65 bytes per packet: a 7-byte header plus up to 58 text bytes.
@@ -125,15 +126,19 @@ Public Class USBConnection
             ' alive for the life of this object even though nothing else holds the SafeWaitHandle
             ' in use. Reads and writes share this one event and structure, so only one I/O may be
             ' outstanding at a time; threadlock enforces that.
-            noverlapped.EventHandle = iocompletesafe.DangerousGetHandle
+            noverlapped(0).EventHandle = iocompletesafe.DangerousGetHandle
         Catch ex As Exception
             MsgBox("Exception trying to add reference to iocomplete event \r\n" & ex.Message)
         End Try
         threadtimeout = 1000
 
         ' Unmanaged memory is used because an overlapped ReadFile keeps writing into its buffer
-        ' after the call returns, and a managed array is pinned only during the call.
+        ' after the call returns, and a managed array is pinned only during the call. For the same
+        ' reason the overlapped structure and the write buffer stay pinned for the life of this
+        ' object.
         pINBuffer = Marshal.AllocHGlobal(MAX_PKT_LENGTH)
+        GCHandle.Alloc(noverlapped, GCHandleType.Pinned)
+        GCHandle.Alloc(OutBuffer, GCHandleType.Pinned)
     End Sub
 
     Private Function CheckIfPresentAndGetUSBDevicePath() As Boolean
@@ -198,9 +203,10 @@ Public Class USBConnection
                     ptrbuf = Marshal.AllocHGlobal(CType(buffersize, IntPtr))
 
                     If Not (NativeMethods.SetupDiGetDeviceRegistryProperty(mDeviceInfoSet, devInfoData, SPDRP_HARDWAREID, regtype, ptrbuf, buffersize, requiredsize)) Then
-                        NativeMethods.SetupDiDestroyDeviceInfoList(mDeviceInfoSet)
-                        success = False
-                        Return success
+                        ' A device whose hardware ID cannot be read is skipped.
+                        Marshal.FreeHGlobal(ptrbuf)
+                        memberindex += CType(1, UInteger)
+                        Continue Do
                     Else
                         count = CType(Marshal.GetLastWin32Error(), UInteger)
                         ' The hardware ID property can hold several null-separated strings;
@@ -284,7 +290,7 @@ founddevice:
     ''' Returns an empty list when no device is found, otherwise the single name "USB.0".
     ''' </summary>
     Public Function Enumerate() As List(Of String) Implements Connection.Enumerate
-        threadlock.Wait(threadtimeout)
+        Dim locked As Boolean = threadlock.Wait(threadtimeout)
 
         Dim names As New List(Of String)
         Dim counter As Integer = 0
@@ -292,7 +298,7 @@ founddevice:
             names.Add("USB." & counter)
             counter = counter + 1
         End If
-        threadlock.Release()
+        If locked Then threadlock.Release()
         Return names
     End Function
 
@@ -307,6 +313,11 @@ founddevice:
         If threadlock.Wait(threadtimeout) = False Then Return ReturnCodes.S_ERROR
 
         If CheckIfPresentAndGetUSBDevicePath() Then
+            ' Handles from an earlier successful Open are closed before they are replaced.
+            If AttachedState Then
+                WriteHandleToUSBDevice.Close()
+                ReadHandleToUSBDevice.Close()
+            End If
             Me.WriteHandleToUSBDevice = NativeMethods.CreateFile(Me.DevicePath, _
                                                                             GENERIC_WRITE, _
                                                                             OPEN_EXISTING, _
@@ -359,7 +370,7 @@ founddevice:
     End Function
 
     Public Function Close() As Boolean Implements Connection.Close
-        threadlock.Wait(threadtimeout)
+        If threadlock.Wait(threadtimeout) = False Then Return False
         ' Each Close is guarded separately, because either handle may be Nothing or already closed
         ' and the other must still be closed.
         Try
@@ -441,7 +452,8 @@ founddevice:
             If Not AttachedState Then
                 Throw New Exception("Error: Not Connected")
             End If
-            If (NativeMethods.WriteFile(WriteHandleToUSBDevice, writebuf, MAX_PKT_LENGTH, count, noverlapped)) Then
+            writebuf.CopyTo(OutBuffer, 0)
+            If (NativeMethods.WriteFile(WriteHandleToUSBDevice, OutBuffer, MAX_PKT_LENGTH, count, noverlapped(0))) Then
                 Return True
             Else
                 Do
@@ -496,13 +508,13 @@ founddevice:
         Dim status As Boolean
         ' Zeroing InternalHigh first means a byte count left by an earlier I/O is not mistaken for
         ' this one.
-        noverlapped.InternalHigh = CType(0, IntPtr)
+        noverlapped(0).InternalHigh = CType(0, IntPtr)
         ' Reads that complete at once are stale packets queued before this exchange and are
         ' discarded. The first read that pends is cancelled, so no read is left writing into
         ' pINBuffer when the next Write starts.
         Do
 
-            status = NativeMethods.ReadFile(ReadHandleToUSBDevice, pINBuffer, MAX_PKT_LENGTH, count, noverlapped)
+            status = NativeMethods.ReadFile(ReadHandleToUSBDevice, pINBuffer, MAX_PKT_LENGTH, count, noverlapped(0))
 
         Loop While status
         NativeMethods.CancelIo(Me.ReadHandleToUSBDevice)
@@ -516,9 +528,9 @@ founddevice:
         Dim count As UInteger
 
         Try
-            noverlapped.InternalHigh = CType(0, IntPtr)
+            noverlapped(0).InternalHigh = CType(0, IntPtr)
 
-            If (NativeMethods.ReadFile(ReadHandleToUSBDevice, pINBuffer, MAX_PKT_LENGTH, count, noverlapped)) Then
+            If (NativeMethods.ReadFile(ReadHandleToUSBDevice, pINBuffer, MAX_PKT_LENGTH, count, noverlapped(0))) Then
                 ' We were lucky a packet was received before we tried to read it
             Else
                 ' status was false because a packet has not been received yet, nothing has gone wrong
@@ -528,7 +540,7 @@ founddevice:
 
                     If (Me.iocomplete.WaitOne(1000)) Then
                         ' Lucky again a packet has been received and we can now get it
-                        count = CType(noverlapped.InternalHigh, UInteger)
+                        count = CType(noverlapped(0).InternalHigh, UInteger)
 
                     Else
                         ' Still no packet after an attempt at waiting, so the device could be disconnected
