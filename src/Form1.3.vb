@@ -41,13 +41,13 @@ Partial Public Class Form1
         loc.Y = My.Settings.WindowY
 
         ' If window position is not set (-1), center on screen.
-        If (loc.X < 0) Then
+        If (loc.X = -1) Then
             ' "/" gives a Double that is rounded back to Integer, e.g. (1920 - 801) / 2 = 559.5
             ' rounds to 560.
             loc.X = (Screen.PrimaryScreen.WorkingArea.Width - Me.Width) / 2
         End If
 
-        If (loc.Y < 0) Then
+        If (loc.Y = -1) Then
             loc.Y = (Screen.PrimaryScreen.WorkingArea.Height - Me.Height) / 2
         End If
 
@@ -112,7 +112,7 @@ Partial Public Class Form1
 
         'Set the default enable register for loading calibration
         tbxMeterCustomSend1.Text = "*ESE 60;*SRE 48;*PRE 64"
-        tbxMeterCustomSend2.Text = "STAT:QEUES:ENABLE 17;VOLT:ENABLE 65535"
+        tbxMeterCustomSend2.Text = "STAT:QUES:ENABLE 17;VOLT:ENABLE 65535"
 
         'Create the thread to automatically check all states
         AutoThread = New Thread(AddressOf AutoRead)

@@ -80,12 +80,16 @@ Partial Public Class Form1
             respstring = amp.Type
             Select Case respstring
                 Case Is <> "Error: Not Connected"
-                    If respstring.Split(","c)(1).Contains("GSI") Then
-                        autoQueries.Add(New Query(pbxAmpStatusPicture, "F_STATE?", led_current))
-                        autoQueries.Add(New Query(pbxAmpStatusPicture, "F_TRIP?", led_latches))
-                        autoQueries.Add(New Query(tbxAmpPower, "F_LOC?"))
-                        autoQueries.Add(New Query(tbxAmpReflected, "F_TRIP?"))
-                    End If
+                    ' A type string without a comma has no field 1 and adds no GSI queries.
+                    Try
+                        If respstring.Split(","c)(1).Contains("GSI") Then
+                            autoQueries.Add(New Query(pbxAmpStatusPicture, "F_STATE?", led_current))
+                            autoQueries.Add(New Query(pbxAmpStatusPicture, "F_TRIP?", led_latches))
+                            autoQueries.Add(New Query(tbxAmpPower, "F_LOC?"))
+                            autoQueries.Add(New Query(tbxAmpReflected, "F_TRIP?"))
+                        End If
+                    Catch ex As IndexOutOfRangeException
+                    End Try
             End Select
         End If
 
@@ -384,6 +388,7 @@ Partial Public Class Form1
             ly += 27
             i += 1
         Next
+        font.Dispose()
 
     End Sub
 
@@ -444,18 +449,16 @@ Partial Public Class Form1
 #End Region
 
     Private Sub AutoRead()
-        ' Lets the polling loop write to form controls from its own thread. The flag is shared by
-        ' all controls in the process.
-        Control.CheckForIllegalCrossThreadCalls = False
         Do
-            ' Under mono a control's setter can wait on a lock, where an Interrupt meant to wake a
-            ' sleep lands instead; it only cuts that pass short.
+            ' Each pass runs on the UI thread, which owns the controls and paints the panel arrays;
+            ' this thread only paces the passes. An Interrupt meant to wake a sleep can land in the
+            ' wait for a pass instead; it only stops that wait.
             Try
             If (AmpMode = AmpModeEnum.MODE_TEXT) Then
 
-                AutoReadText()
+                Invoke(New MethodInvoker(AddressOf AutoReadText))
             ElseIf (AmpMode = AmpModeEnum.MODE_PANEL) Then
-                AutoReadPanel()
+                Invoke(New MethodInvoker(AddressOf AutoReadPanel))
 
             Else
 
@@ -478,7 +481,9 @@ Partial Public Class Form1
             Catch ex As ThreadInterruptedException
 
             End Try
-        Loop
+            ' A close whose interrupt was spent on this sleep has set ExitApp; a next pass would wait
+            ' for the UI thread, which is joining this one.
+        Loop Until ExitApp
     End Sub
 
     Private Sub AmpModeChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tcAmpMode.SelectedIndexChanged
@@ -662,6 +667,7 @@ Partial Public Class Form1
         g.DrawArc(panelink, w - b - m, b, m, m, 265, 100)
         g.DrawArc(panelink, w - b - m, h - b - m, m, m, 355, 100)
         g.DrawArc(panelink, b, h - b - m, m, m, 85, 100)
+        font.Dispose()
 
     End Sub
 
@@ -874,6 +880,8 @@ Partial Public Class Form1
                 DrawLed(g, p, x + 3, y + 60)
             Next
         Next
+        font.Dispose()
+        smallfont.Dispose()
 
     End Sub
 

@@ -30,6 +30,7 @@ Public Class FormTests
                 Assert.Equal(Tcp, f.lbxAmpDevice.SelectedItem)
                 Assert.Equal(Color.LightGreen, f.lbxAmpDevice.BackColor)
                 Assert.True(f.btnAmpIdentify.Enabled)
+                Assert.StartsWith("STAT:QUES:ENABLE ", f.tbxMeterCustomSend2.Text)
             End Sub, Tcp)
     End Sub
 
@@ -156,8 +157,12 @@ Public Class FormTests
                 End Sub)
             WithForm(
                 Sub(f)
+                    ' Every pass writes the controls on the UI thread.
+                    Dim offThread As Boolean = False
+                    AddHandler f.tbxAmpIdentify.TextChanged, Sub() offThread = offThread OrElse f.InvokeRequired
                     f.tcAmpMode.SelectedTab = f.tabAmpAuto
                     Assert.True(WaitFor(Function() f.tbxAmpIdentify.Text = "AmpSim,AMP100,0,1.0" AndAlso f.tbxAmpTemperature.Text <> "" AndAlso f.cbxAmpOperate.Checked))
+                    Assert.False(offThread)
                     f.nudAmpUpdateTime.Value = 300
                     Assert.Equal(300, My.MySettings.Default.UpdateRate)
 
@@ -177,6 +182,8 @@ Public Class FormTests
         WithForm(
             Sub(f)
                 Dim a = Amp(f)
+                Dim offThread As Boolean = False
+                AddHandler f.pbxAmpDisplay.Invalidated, Sub() offThread = offThread OrElse f.InvokeRequired
                 f.tcAmpMode.SelectedTab = f.tabAmpPanel
                 Dim lit = Function() DirectCast(GetField(f, "litpixels"), Rectangle())
                 Assert.True(WaitFor(Function() lit() IsNot Nothing AndAlso lit().Length > 100 AndAlso CStr(GetField(f, "panelmodel")) = "AMP100"))
@@ -192,6 +199,7 @@ Public Class FormTests
                 Raise(f.pbxAmpButton, "OnClick", EventArgs.Empty)
                 Assert.True(WaitFor(Function() CBool(GetField(f, "button_lit"))))
                 a.Query("UNMUTE")
+                Assert.False(offThread)
             End Sub, Tcp)
         ' A GSI amplifier, a second stand-in on another loopback address.
         Dim exe = Path.Combine(Path.GetDirectoryName(GetType(FormTests).Assembly.Location), "../../../../../stubs/AmpSim/bin/Debug/net48/AmpSim.exe")

@@ -60,6 +60,15 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub AutoReadText_BuildsItsListFromATypeWithoutAComma()
+        Dim conn As New FakeConnection()
+        Dim f = FormWithFake(conn)
+        conn.Replies("TYPE?") = "AMP100"
+        CallPrivate(f, "AutoReadText")
+        Assert.Equal(12, DirectCast(GetField(f, "autoQueries"), IList).Count)
+    End Sub
+
+    <Fact>
     Public Sub QueryUpdate_WritesTheFirstOutputFromTheFirstSource()
         Dim conn As New FakeConnection()
         Dim amp = FakeAmp(conn)
@@ -105,5 +114,39 @@ Public Class RuleTests
         conn.Replies("TEMP?") = "Error: comms failure"
         Assert.False(Update(Activator.CreateInstance(QueryType, tb, "TEMP?"), amp))
         Assert.Equal("old", tb.Text)
+    End Sub
+
+    ''' <summary>GPIBConnection over the GPIB stand-in, whose device is a server of this test's.</summary>
+    <Fact>
+    Public Sub GpibConnection_ReturnsDeviceErrorsAndTriggerFailures()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Dim replies As New Dictionary(Of String, String) From {{"*STB?", "32"}, {"*ESR?", "32"}, {"SYST:ERR?", "0,No error"}}
+        Dim server As New Threading.Thread(
+            Sub()
+                Using c = listener.AcceptTcpClient(), r As New IO.StreamReader(c.GetStream()), w As New IO.StreamWriter(c.GetStream())
+                    Dim line = r.ReadLine()
+                    Do Until line Is Nothing OrElse line = "QUIT"
+                        If replies.ContainsKey(line) Then w.Write(replies(line) & vbLf) : w.Flush()
+                        line = r.ReadLine()
+                    Loop
+                End Using
+            End Sub) With {.IsBackground = True}
+        server.Start()
+        Dim standin = Environment.GetEnvironmentVariable("NI4882_STANDIN")
+        Environment.SetEnvironmentVariable("NI4882_STANDIN", "127.0.0.1:" & DirectCast(listener.LocalEndpoint, Net.IPEndPoint).Port)
+        Dim conn As New Sydelin.GPIBConnection()
+        Try
+            Assert.Equal(Sydelin.ReturnCodes.S_FULL, conn.Open("GPIB.0.1"))
+            ' The status byte flags an event and *ESR? reports a command error.
+            Assert.Equal("Command Error : 0,No error" & vbCrLf, conn.Query("TEMP?"))
+            ' A device that goes away makes the trigger's bus call fail.
+            DirectCast(GetField(conn, "GpibDevice"), NationalInstruments.NI4882.Device).Write("QUIT")
+            Assert.StartsWith("Error: ", conn.Trigger())
+        Finally
+            conn.Close()
+            Environment.SetEnvironmentVariable("NI4882_STANDIN", standin)
+            listener.Stop()
+        End Try
     End Sub
 End Class
