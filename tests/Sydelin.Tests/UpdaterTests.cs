@@ -86,12 +86,8 @@ namespace Sydelin.Tests
         [InlineData(":10900000404142434445464748494A4B4C4D4E4FE8", "Query Successful|Loading Hex File Complete|Erase Complete|Programming Complete|Verify Failed")]   // past the stand-in's 32 KB flash
         public void UpdateStartRunsTheSteps(string record, string steps)
         {
-            var c = new Connection_RS422();
-            c.Open(Port);
-            c.Query("BOOTLOAD_LKWS");
-            c.Close();
             var lbx = new ListBox();
-            var upd = new UpdaterRS422(Port, lbx, new ProgressBar(), () => { }, () => { }, () => { });
+            var upd = InBootloader(lbx);
             string[] expected = steps.Split('|');
             try
             {
@@ -101,20 +97,27 @@ namespace Sydelin.Tests
             {
                 upd.Dispose();   // its worker thread would otherwise keep the runner alive
             }
+            var c = new Connection_RS422();
             c.Open(Port);
             c.QueryEx(new byte[] { 9, 1, 0, 0, 0 });   // RESET leaves the bootloader
             c.Close();
         }
 
-        [Fact]
-        public void StepsProgramOnlyTheLastFileAndNotTheBootloaderArea()
+        /// <summary>Puts the stand-in in its bootloader and makes an updater for it.</summary>
+        static UpdaterRS422 InBootloader(ListBox lbx)
         {
             var c = new Connection_RS422();
             c.Open(Port);
             c.Query("BOOTLOAD_LKWS");
             c.Close();
+            return new UpdaterRS422(Port, lbx, new ProgressBar(), () => { }, () => { }, () => { });
+        }
+
+        [Fact]
+        public void StepsProgramOnlyTheLastFileAndNotTheBootloaderArea()
+        {
             var lbx = new ListBox();
-            var upd = new UpdaterRS422(Port, lbx, new ProgressBar(), () => { }, () => { }, () => { });
+            var upd = InBootloader(lbx);
             try
             {
                 RunUpdate("", lbx, () => upd.QueryStart(), "Query Successful");
