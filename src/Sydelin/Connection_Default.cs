@@ -38,7 +38,7 @@ namespace Sydelin
 
         ~Connection_Default()
         {
-            if (!Environment.HasShutdownStarted) Dispose(false);
+            Dispose(false);
         }
 
         #endregion
