@@ -64,14 +64,14 @@ namespace Sydelin
         ListBox ListBox1;
         Thread WorkerThread;
         int WorkerThreadResults;
-        private void PRINT_STATUS(object state, object s)
+        private void PRINT_STATUS(THREAD_STATE state, string s)
         {
-            if (Operators.ConditionalCompareObjectEqual(state, THREAD_STATE.THREAD_NULL, false) || Operators.ConditionalCompareObjectNotEqual(state, thread_state_last, false))
+            if (state == THREAD_STATE.THREAD_NULL || (int)state != thread_state_last)
             {
                 ListBox1.Items.Add(s);
                 ListBox1.SelectedIndex = ListBox1.Items.Count - 1;
             }
-            thread_state_last = Conversions.ToInteger(state);
+            thread_state_last = (int)state;
         }
         public bool ConfigWordProgramming = false;
         bool inTimer = false;
@@ -210,22 +210,22 @@ namespace Sydelin
                     RawData[4] = (byte)((value >> 16) & 0xFF);
                 }
             }
-            public byte get_Data(object index)
+            public byte get_Data(int index)
             {
-                if (Conversions.ToBoolean(Operators.ConditionalCompareObjectGreater(index, data_length, false)))
+                if (index > data_length)
                 {
                     throw new Exception("Index " + index.ToString() + " out of bounds (" + (RawData[1] - 1).ToString() + ")");
                 }
 
-                return RawData[Conversions.ToInteger(Operators.AddObject(index, 5))]; // first 5 bytes are command, count and address
+                return RawData[index + 5]; // first 5 bytes are command, count and address
             }
-            public void set_Data(object index, byte value)
+            public void set_Data(int index, byte value)
             {
-                if (Conversions.ToBoolean(Operators.ConditionalCompareObjectGreater(index, data_length, false)))
+                if (index > data_length)
                 {
                     throw new Exception("Index " + index.ToString() + " out of bounds (" + (RawData[1] - 1).ToString() + ")");
                 }
-                RawData[Conversions.ToInteger(Operators.AddObject(index, 5))] = value; // first 5 bytes are command, count and address
+                RawData[index + 5] = value; // first 5 bytes are command, count and address
             }
         }
 
@@ -724,7 +724,7 @@ namespace Sydelin
                     {   // empty lines ok
                         continue;
                     }
-                    if (Operators.CompareString(data[0].ToString(), ":", false) != 0)
+                    if (data[0] != ':')
                         throw (new Exception("Missing : in hex file"));   // every line starts with a :
                     data = data.Substring(1, (data.Length - 1));
 
@@ -845,11 +845,11 @@ namespace Sydelin
                 tmp = (byte)(input & 0xFU); // get 4 LSB's
                 if (tmp <= 9)
                 {
-                    bin[(7 - i)] = (char)(tmp + Strings.Asc("0"));
+                    bin[(7 - i)] = (char)(tmp + '0');
                 }
                 else
                 { // 10-15
-                    bin[(7 - i)] = (char)(tmp + Strings.Asc("A") - 10);
+                    bin[(7 - i)] = (char)(tmp + 'A' - 10);
                 }
                 input >>= 4;
             }
@@ -866,17 +866,17 @@ namespace Sydelin
             for (int i = 0; i <= (s.Length - 1); i++)
             {
                 byte c = (byte)Strings.Asc(s[s.Length - i - 1]);
-                if (c > Strings.Asc("A") - 1 & c < Strings.Asc("F") + 1)
+                if (c > 'A' - 1 & c < 'F' + 1)
                 {
-                    c = (byte)(10 + (c - Strings.Asc("A")));
+                    c = (byte)(10 + (c - 'A'));
                 }
-                else if (c > Strings.Asc("a") - 1 & c < Strings.Asc("f") + 1)
+                else if (c > 'a' - 1 & c < 'f' + 1)
                 {
-                    c = (byte)(10 + (c - Strings.Asc("a")));
+                    c = (byte)(10 + (c - 'a'));
                 }
                 else
                 {
-                    c = (byte)(c - Strings.Asc("0"));
+                    c = (byte)(c - '0');
                 }
                 ret += (uint)(c * incrementSize);
                 incrementSize *= 16;
@@ -955,7 +955,7 @@ namespace Sydelin
                             cmd_to_send.DataLength = count;
                         }
                         cmd_to_send.Count = (int)(count / 8.0);
-                        if (Conversions.ToBoolean((int)(count & 7)))
+                        if ((count & 7) != 0)
                         {
                             cmd_to_send.Count += 1;
                         }
