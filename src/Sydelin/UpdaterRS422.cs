@@ -191,17 +191,7 @@ namespace Sydelin
             {
                 get
                 {
-                    int TAG0_reg;
-                    int TAG1_reg;
-                    int TAG2_reg;
-                    int address_value;
-
-                    TAG2_reg = RawData[4] << HEX_FILE_BYTES_PER_LINE;
-                    TAG1_reg = RawData[3] << 8;
-                    TAG0_reg = RawData[2];
-                    address_value = TAG0_reg | TAG1_reg | TAG2_reg;
-
-                    return address_value;
+                    return RawData[2] | (RawData[3] << 8) | (RawData[4] << 16);
                 }
                 set
                 {
@@ -471,7 +461,7 @@ namespace Sydelin
                     int rows_at_a_time = 64;
                     int start_program_memory_address = 0x00000800; // don't erase bootloader area, only erase user program. This not only protects the bootloader from erasing it, it protects it from accidentally erasing itself and requiring PICKIT to reflash
                     int total_program_memory_bytes = (int)MemoryRegions[region_index].Size;
-                    int bytes_in_row = HEX_FILE_BYTES_PER_LINE;// the .hex addressing is a byte count, not a word count
+                    int bytes_in_row = 16;// the .hex addressing is a byte count, not a word count
                     BootloaderCommand cmd_to_send = new BootloaderCommand((int)BootloaderCommand.BCMND.ER_MEM, 0, 0);
                     byte[] data = null;
 
