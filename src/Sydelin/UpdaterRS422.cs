@@ -476,7 +476,7 @@ namespace Sydelin
                             SendResults(THREAD_STATE.FAILED);
                             return;
                         }
-                        progressStatus = (int)((100 * (i - start_program_memory_address)) / (total_program_memory_bytes - start_program_memory_address));
+                        progressStatus = (100 * (i - start_program_memory_address)) / (total_program_memory_bytes - start_program_memory_address);
                         did_anything = true;
                     }
                 }
@@ -613,7 +613,7 @@ namespace Sydelin
                             }
                             else if (cmd_received.Address != (current_address))
                             {
-                                throw (new Exception("Received wrong address: Asked for 0x" + this.HexToString((uint)current_address, 3) + " got 0x" + this.HexToString((uint)cmd_received.Address, 3)));
+                                throw (new Exception("Received wrong address: Asked for 0x" + this.HexToString(current_address, 3) + " got 0x" + this.HexToString((uint)cmd_received.Address, 3)));
                             }
                             else if (cmd_received.Count != nominal_bytes_to_read)
                             {
@@ -651,9 +651,9 @@ namespace Sydelin
                 SendStatus("Verify completed ok");
                 SendResults(THREAD_STATE.SUCCESS);
             }
-            catch (Exception _e1)
+            catch (Exception ex)
             {
-                SendStatus("Verify Failed: " + _e1.Message);
+                SendStatus("Verify Failed: " + ex.Message);
                 SendResults(THREAD_STATE.FAILED);
             }
 
@@ -746,7 +746,7 @@ namespace Sydelin
                             uint hex_file_address;
 
                             /* Construct our full 32-bit address. */
-                            hex_file_address = (uint)(extended_linear_address_seen * 0x10000 + address);
+                            hex_file_address = extended_linear_address_seen * 0x10000 + address;
                             /* Search all supported address ranges to see if this address
                              * falls into the bounds of one of our memory regions. */
                             int region_index;
@@ -787,9 +787,9 @@ namespace Sydelin
 
                 PRINT_STATUS(THREAD_STATE.THREAD_NULL, "Loading Hex File Complete");
             }
-            catch (Exception _ex)
+            catch (Exception ex)
             {
-                PRINT_STATUS(THREAD_STATE.THREAD_NULL, "Load Failed: " + _ex.Message);
+                PRINT_STATUS(THREAD_STATE.THREAD_NULL, "Load Failed: " + ex.Message);
                 return false;
             }
             finally
@@ -918,16 +918,16 @@ namespace Sydelin
                     switch (region.Type)
                     {
                         case MemType.MEMORY_REGION_CONFIG:
-                            cmd_to_send.Command = (BootloaderCommand.BCMND)BootloaderCommand.BCMND.WT_CONFIG;
+                            cmd_to_send.Command = BootloaderCommand.BCMND.WT_CONFIG;
                             break;
                         case MemType.MEMORY_REGION_EEDATA:
-                            cmd_to_send.Command = (BootloaderCommand.BCMND)BootloaderCommand.BCMND.WR_EE;
+                            cmd_to_send.Command = BootloaderCommand.BCMND.WR_EE;
                             break;
                         case MemType.MEMORY_REGION_PROGRAM_MEM:
-                            cmd_to_send.Command = (BootloaderCommand.BCMND)BootloaderCommand.BCMND.WR_MEM;
+                            cmd_to_send.Command = BootloaderCommand.BCMND.WR_MEM;
                             break;
                     }
-                    uint current_address = (uint)region.Address;
+                    uint current_address = region.Address;
                     while (current_address < (region.Address + region.Size))
                     {
                         cmd_to_send.Address = (int)current_address;
@@ -944,7 +944,7 @@ namespace Sydelin
                             count = bytesPerPacket;
                             cmd_to_send.DataLength = count;
                         }
-                        cmd_to_send.Count = (int)(count / 8.0);
+                        cmd_to_send.Count = count / 8;
                         if ((count & 7) != 0)
                         {
                             cmd_to_send.Count += 1;
