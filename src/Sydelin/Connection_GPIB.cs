@@ -25,11 +25,11 @@ namespace Sydelin
         bool gpib_checksize;
 
         string formatstr(string str) {
-            return str.Trim('\n').Replace(('\n').ToString(), (@"\n")).Replace('\r'.ToString(), @"\r");
+            return str.Trim('\n').Replace("\n", @"\n").Replace("\r", @"\r");
         }
 
         string unformatstr(string str) {
-            var tmp = str.Replace(@"\n", (Conversions.ToString('\n'))).Replace(@"\r", (Conversions.ToString('\r')));
+            var tmp = str.Replace(@"\n", "\n").Replace(@"\r", "\r");
             if (tmp.Last() != '\n') {
             }
             return tmp;
@@ -208,7 +208,7 @@ namespace Sydelin
                     throw new Exception("Could not get CIC status");
                 }
                 GpibBoard.IOTimeout = TimeoutValue.T1s;
-                GpibBoard.EndOfStringCharacter = (byte)Strings.AscW('\n');
+                GpibBoard.EndOfStringCharacter = (byte)'\n';
                 GpibBoard.SetEndOnWrite = false;
                 GpibBoard.TerminateReadOnEndOfString = true;
                 GpibBoardIndex = adaptorIndex;
@@ -367,8 +367,7 @@ namespace Sydelin
                     GpibDevice.IOTimeout = TimeoutValue.T1s;
                 }
 
-                var x = unformatstr(str);
-                GpibDevice.Write(x);
+                GpibDevice.Write(unformatstr(str));
 
                 ret = GpibDevice.ReadByteArray();
 
@@ -820,7 +819,7 @@ namespace Sydelin
                 }
 
                 PollFlags = GpibDevice.SerialPoll();
-                if (((short)(~(int)PollFlags & (int)SerialPollFlags.MAV)) != 0) // MAV queue msg available
+                if ((PollFlags & SerialPollFlags.MAV) == 0) // no MAV yet: wait for a message
                 {
                     if (waitSrq) {
                         try {
@@ -867,7 +866,7 @@ namespace Sydelin
             }
             GpibAccess.Exit();
 
-            return Conversions.ToBoolean((PollFlags & SerialPollFlags.MAV) != 0);
+            return (PollFlags & SerialPollFlags.MAV) != 0;
         }
 
 
@@ -935,7 +934,7 @@ namespace Sydelin
                     }
                 }
 
-                if (((byte)(int)PollFlags & 0x8) != 0) // The device specific event bit in STB (STB).
+                if (((int)PollFlags & 0x8) != 0) // The device specific event bit in STB (STB).
                 {
                     GpibDevice.Write(unformatstr(@"STAT:QUES:EVENT?;VOLT:EVENT?;STAT:QUES:FREQ:EVENT?\n"));
                     message = formatstr(GpibDevice.ReadString());
@@ -947,7 +946,7 @@ namespace Sydelin
                     catch {
                     }
 
-                    if (Conversions.ToBoolean((iChkBits & 0x0001))) // Only Check Volt report
+                    if ((iChkBits & 0x0001) != 0) // Only Check Volt report
                     {
                         GpibDevice.Write(unformatstr(@"STAT:QUES:VOLT:COND?"));
                         message = formatstr(GpibDevice.ReadString());
