@@ -73,7 +73,7 @@ namespace Sydelin
                     throw new Exception("writing");
 
                 int byteCount;
-                byteCount = PortConn.Read(ref in_buffer, 0, 128, timeout);
+                byteCount = PortConn.Read(ref in_buffer, 0, MAX_PKT_STR, timeout);
                 if (byteCount == 0)
                     throw new Exception("reading");
 
@@ -102,7 +102,7 @@ namespace Sydelin
         {
             byte[] d = new byte[531];
             byte[] buffer = new byte[531];
-            byte[] configOutputReport = new byte[531];
+            byte[] received = new byte[531];
 
             if (send_data.Length == 0)
             {
@@ -148,14 +148,14 @@ namespace Sydelin
                 value = 0;
                 while (true)
                 {
-                    if (PortConn.Read(ref configOutputReport, 0, 1, query_timeout) == 0)
+                    if (PortConn.Read(ref received, 0, 1, query_timeout) == 0)
                         throw new Exception("timeout");
-                    if (configOutputReport[0] == 0x0F) continue;
-                    if (configOutputReport[0] == 0x04) break;
-                    if (configOutputReport[0] == 0x05 && PortConn.Read(ref configOutputReport, 0, 1, query_timeout) == 0)
+                    if (received[0] == 0x0F) continue;
+                    if (received[0] == 0x04) break;
+                    if (received[0] == 0x05 && PortConn.Read(ref received, 0, 1, query_timeout) == 0)
                         throw new Exception("timeout");
-                    buffer[length++] = configOutputReport[0];
-                    value += configOutputReport[0];
+                    buffer[length++] = received[0];
+                    value += received[0];
                 }
                 if ((value & 0xFF) != 0)
                     throw new Exception("bad checksum");
