@@ -16,7 +16,6 @@ namespace Sydelin
         {
             //get the methods of properties of this class using reflections
             System.Reflection.MethodInfo[] methodInfos = typeof(Amplifier).GetMethods();
-            int[] lengths = new int[1];
             List<String> matchedMethod = new List<String>();
 
             //go through all the methods
@@ -32,9 +31,8 @@ namespace Sydelin
                 }
             }
 
-            string[] matchedMethod2 = matchedMethod.ToArray();
             //return the array of method names in string
-            return matchedMethod2;
+            return matchedMethod.ToArray();
 
         }
 
@@ -245,7 +243,7 @@ namespace Sydelin
                     byte j = 0;
                     foreach (char c in decode_string)
                     {
-                        decode_vector[(int)c] = (byte)j;
+                        decode_vector[(int)c] = j;
                         j += 1;
                     }
 
