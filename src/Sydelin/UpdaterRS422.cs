@@ -64,14 +64,14 @@ namespace Sydelin
         ListBox ListBox1;
         Thread WorkerThread;
         int WorkerThreadResults;
-        private void PRINT_STATUS(object state, object s)
+        private void PRINT_STATUS(THREAD_STATE state, string s)
         {
-            if (Operators.ConditionalCompareObjectEqual(state, THREAD_STATE.THREAD_NULL, false) || Operators.ConditionalCompareObjectNotEqual(state, thread_state_last, false))
+            if (state == THREAD_STATE.THREAD_NULL || (int)state != thread_state_last)
             {
                 ListBox1.Items.Add(s);
                 ListBox1.SelectedIndex = ListBox1.Items.Count - 1;
             }
-            thread_state_last = Conversions.ToInteger(state);
+            thread_state_last = (int)state;
         }
         public bool ConfigWordProgramming = false;
         bool inTimer = false;
@@ -191,17 +191,7 @@ namespace Sydelin
             {
                 get
                 {
-                    int TAG0_reg;
-                    int TAG1_reg;
-                    int TAG2_reg;
-                    int address_value;
-
-                    TAG2_reg = RawData[4] << HEX_FILE_BYTES_PER_LINE;
-                    TAG1_reg = RawData[3] << 8;
-                    TAG0_reg = RawData[2];
-                    address_value = TAG0_reg | TAG1_reg | TAG2_reg;
-
-                    return address_value;
+                    return RawData[2] | (RawData[3] << 8) | (RawData[4] << 16);
                 }
                 set
                 {
@@ -210,22 +200,22 @@ namespace Sydelin
                     RawData[4] = (byte)((value >> 16) & 0xFF);
                 }
             }
-            public byte get_Data(object index)
+            public byte get_Data(int index)
             {
-                if (Conversions.ToBoolean(Operators.ConditionalCompareObjectGreater(index, data_length, false)))
+                if (index > data_length)
                 {
                     throw new Exception("Index " + index.ToString() + " out of bounds (" + (RawData[1] - 1).ToString() + ")");
                 }
 
-                return RawData[Conversions.ToInteger(Operators.AddObject(index, 5))]; // first 5 bytes are command, count and address
+                return RawData[index + 5]; // first 5 bytes are command, count and address
             }
-            public void set_Data(object index, byte value)
+            public void set_Data(int index, byte value)
             {
-                if (Conversions.ToBoolean(Operators.ConditionalCompareObjectGreater(index, data_length, false)))
+                if (index > data_length)
                 {
                     throw new Exception("Index " + index.ToString() + " out of bounds (" + (RawData[1] - 1).ToString() + ")");
                 }
-                RawData[Conversions.ToInteger(Operators.AddObject(index, 5))] = value; // first 5 bytes are command, count and address
+                RawData[index + 5] = value; // first 5 bytes are command, count and address
             }
         }
 
@@ -471,7 +461,7 @@ namespace Sydelin
                     int rows_at_a_time = 64;
                     int start_program_memory_address = 0x00000800; // don't erase bootloader area, only erase user program. This not only protects the bootloader from erasing it, it protects it from accidentally erasing itself and requiring PICKIT to reflash
                     int total_program_memory_bytes = (int)MemoryRegions[region_index].Size;
-                    int bytes_in_row = HEX_FILE_BYTES_PER_LINE;// the .hex addressing is a byte count, not a word count
+                    int bytes_in_row = 16;// the .hex addressing is a byte count, not a word count
                     BootloaderCommand cmd_to_send = new BootloaderCommand((int)BootloaderCommand.BCMND.ER_MEM, 0, 0);
                     byte[] data = null;
 
@@ -486,7 +476,7 @@ namespace Sydelin
                             SendResults(THREAD_STATE.FAILED);
                             return;
                         }
-                        progressStatus = (int)((100 * (i - start_program_memory_address)) / (total_program_memory_bytes - start_program_memory_address));
+                        progressStatus = (100 * (i - start_program_memory_address)) / (total_program_memory_bytes - start_program_memory_address);
                         did_anything = true;
                     }
                 }
@@ -623,7 +613,7 @@ namespace Sydelin
                             }
                             else if (cmd_received.Address != (current_address))
                             {
-                                throw (new Exception("Received wrong address: Asked for 0x" + this.HexToString((uint)current_address, 3) + " got 0x" + this.HexToString((uint)cmd_received.Address, 3)));
+                                throw (new Exception("Received wrong address: Asked for 0x" + this.HexToString(current_address, 3) + " got 0x" + this.HexToString((uint)cmd_received.Address, 3)));
                             }
                             else if (cmd_received.Count != nominal_bytes_to_read)
                             {
@@ -661,9 +651,9 @@ namespace Sydelin
                 SendStatus("Verify completed ok");
                 SendResults(THREAD_STATE.SUCCESS);
             }
-            catch (Exception _e1)
+            catch (Exception ex)
             {
-                SendStatus("Verify Failed: " + _e1.Message);
+                SendStatus("Verify Failed: " + ex.Message);
                 SendResults(THREAD_STATE.FAILED);
             }
 
@@ -724,7 +714,7 @@ namespace Sydelin
                     {   // empty lines ok
                         continue;
                     }
-                    if (Operators.CompareString(data[0].ToString(), ":", false) != 0)
+                    if (data[0] != ':')
                         throw (new Exception("Missing : in hex file"));   // every line starts with a :
                     data = data.Substring(1, (data.Length - 1));
 
@@ -756,7 +746,7 @@ namespace Sydelin
                             uint hex_file_address;
 
                             /* Construct our full 32-bit address. */
-                            hex_file_address = (uint)(extended_linear_address_seen * 0x10000 + address);
+                            hex_file_address = extended_linear_address_seen * 0x10000 + address;
                             /* Search all supported address ranges to see if this address
                              * falls into the bounds of one of our memory regions. */
                             int region_index;
@@ -797,9 +787,9 @@ namespace Sydelin
 
                 PRINT_STATUS(THREAD_STATE.THREAD_NULL, "Loading Hex File Complete");
             }
-            catch (Exception _ex)
+            catch (Exception ex)
             {
-                PRINT_STATUS(THREAD_STATE.THREAD_NULL, "Load Failed: " + _ex.Message);
+                PRINT_STATUS(THREAD_STATE.THREAD_NULL, "Load Failed: " + ex.Message);
                 return false;
             }
             finally
@@ -845,11 +835,11 @@ namespace Sydelin
                 tmp = (byte)(input & 0xFU); // get 4 LSB's
                 if (tmp <= 9)
                 {
-                    bin[(7 - i)] = (char)(tmp + Strings.Asc("0"));
+                    bin[(7 - i)] = (char)(tmp + '0');
                 }
                 else
                 { // 10-15
-                    bin[(7 - i)] = (char)(tmp + Strings.Asc("A") - 10);
+                    bin[(7 - i)] = (char)(tmp + 'A' - 10);
                 }
                 input >>= 4;
             }
@@ -866,17 +856,17 @@ namespace Sydelin
             for (int i = 0; i <= (s.Length - 1); i++)
             {
                 byte c = (byte)Strings.Asc(s[s.Length - i - 1]);
-                if (c > Strings.Asc("A") - 1 & c < Strings.Asc("F") + 1)
+                if (c > 'A' - 1 & c < 'F' + 1)
                 {
-                    c = (byte)(10 + (c - Strings.Asc("A")));
+                    c = (byte)(10 + (c - 'A'));
                 }
-                else if (c > Strings.Asc("a") - 1 & c < Strings.Asc("f") + 1)
+                else if (c > 'a' - 1 & c < 'f' + 1)
                 {
-                    c = (byte)(10 + (c - Strings.Asc("a")));
+                    c = (byte)(10 + (c - 'a'));
                 }
                 else
                 {
-                    c = (byte)(c - Strings.Asc("0"));
+                    c = (byte)(c - '0');
                 }
                 ret += (uint)(c * incrementSize);
                 incrementSize *= 16;
@@ -928,16 +918,16 @@ namespace Sydelin
                     switch (region.Type)
                     {
                         case MemType.MEMORY_REGION_CONFIG:
-                            cmd_to_send.Command = (BootloaderCommand.BCMND)BootloaderCommand.BCMND.WT_CONFIG;
+                            cmd_to_send.Command = BootloaderCommand.BCMND.WT_CONFIG;
                             break;
                         case MemType.MEMORY_REGION_EEDATA:
-                            cmd_to_send.Command = (BootloaderCommand.BCMND)BootloaderCommand.BCMND.WR_EE;
+                            cmd_to_send.Command = BootloaderCommand.BCMND.WR_EE;
                             break;
                         case MemType.MEMORY_REGION_PROGRAM_MEM:
-                            cmd_to_send.Command = (BootloaderCommand.BCMND)BootloaderCommand.BCMND.WR_MEM;
+                            cmd_to_send.Command = BootloaderCommand.BCMND.WR_MEM;
                             break;
                     }
-                    uint current_address = (uint)region.Address;
+                    uint current_address = region.Address;
                     while (current_address < (region.Address + region.Size))
                     {
                         cmd_to_send.Address = (int)current_address;
@@ -954,8 +944,8 @@ namespace Sydelin
                             count = bytesPerPacket;
                             cmd_to_send.DataLength = count;
                         }
-                        cmd_to_send.Count = (int)(count / 8.0);
-                        if (Conversions.ToBoolean((int)(count & 7)))
+                        cmd_to_send.Count = count / 8;
+                        if ((count & 7) != 0)
                         {
                             cmd_to_send.Count += 1;
                         }
