@@ -238,13 +238,13 @@ namespace AmplifierControl {
                 lblAmpPower.Text = "Power";
                 lblAmpReflected.Text = "Reflected";
                 p = pbxAmpButton.Location;
-                p.Y = Conversions.ToInteger(ButtonHeight_Default);
+                p.Y = ButtonHeight_Default;
                 pbxAmpButton.Location = p;
             } else if (type == 2) {
                 lblAmpPower.Text = "F Total";
                 lblAmpReflected.Text = "F Latched";
                 p = pbxAmpButton.Location;
-                p.Y = Conversions.ToInteger(Operators.AddObject(ButtonHeight_Default, 45));
+                p.Y = ButtonHeight_Default + 45;
                 pbxAmpButton.Location = p;
             }
 
@@ -329,26 +329,26 @@ namespace AmplifierControl {
                 var col3 = Conversions.ToInteger(ledarr[2]);
 
                 for (int idx = 0; idx <= 7; idx++) {
-                    led = Conversions.ToBoolean(col1 >> idx & 1);
+                    led = (col1 >> idx & 1) != 0;
                     if (AutoReadAmpGsiLedsCol1[idx] != led) repaint = true;
                     AutoReadAmpGsiLedsCol1[idx] = led;
                 }
 
                 for (int idx = 0; idx <= 7; idx++) {
-                    led = Conversions.ToBoolean(col2 >> idx & 1);
+                    led = (col2 >> idx & 1) != 0;
                     if (idx == 7) {
                         if (AutoReadAmpGsiLedsCol1[8] != led) repaint = true;
                         AutoReadAmpGsiLedsCol1[8] = led;
                         continue;
                     }
-                    if (idx >= 0 & idx <= 6) {
+                    if (idx >= 0 && idx <= 6) {
                         if (AutoReadAmpGsiLedsCol2[6 - idx] != led) repaint = true;
                         AutoReadAmpGsiLedsCol2[6 - idx] = led;
-                    };
+                    }
                 }
 
                 for (int idx = 0; idx <= 7; idx++) {
-                    led = Conversions.ToBoolean(col3 >> idx & 1);
+                    led = (col3 >> idx & 1) != 0;
                     switch (idx) {
                         case 0:
                             if (AutoReadAmpGsiLedsCol3[1] != led) repaint = true;
@@ -563,7 +563,7 @@ namespace AmplifierControl {
 
                 // check there are 4 elements
                 if (manufarr.Length == 4) {
-                    if (panelmanuf != manufarr[0] | panelmodel != manufarr[1]) {
+                    if (panelmanuf != manufarr[0] || panelmodel != manufarr[1]) {
                         panelmanuf = manufarr[0];
                         panelmodel = manufarr[1];
                         tabAmpPanel.Invalidate();
@@ -573,7 +573,7 @@ namespace AmplifierControl {
                     panelmodel = "Model";
                 }
             } else {
-                if (!String.IsNullOrEmpty(panelmanuf) | !String.IsNullOrEmpty(panelmodel)) {
+                if (!String.IsNullOrEmpty(panelmanuf) || !String.IsNullOrEmpty(panelmodel)) {
                     panelmanuf = "";
                     panelmodel = "";
                     tabAmpPanel.Invalidate();
@@ -655,7 +655,7 @@ namespace AmplifierControl {
 
         private void tmrStatus_Tick(object sender, EventArgs e)
         {
-            tbxAmpStatus.Text = Conversions.ToString(amp.Status());
+            tbxAmpStatus.Text = (string)amp.Status();
         }
 
         private void FrontPanelDisplay_Paint(object sender, PaintEventArgs e)
@@ -686,7 +686,7 @@ namespace AmplifierControl {
                 y = row * 16; // 8 pixels * (2 by 2 pixel size)
                 x = i % 128 * 2;
                 for (int j = 0; j <= 7; j++) {
-                    if (Conversions.ToBoolean(pixel_bits & 1)) {
+                    if ((pixel_bits & 1) != 0) {
                         litpixels[lit_idx] = new Rectangle(x, y, 2, 2);
                         lit_idx++;
                     } else {
@@ -841,14 +841,14 @@ namespace AmplifierControl {
                 int led_num = 0;
                 for (int idx = 0; idx <= 3; idx++) {
                     for (int jdx = 0; jdx <= 8; jdx++) {
-                        if (idx > 1 & jdx > 3)
+                        if (idx > 1 && jdx > 3)
                             break;
                         if (led_num >= led_array.Length) {
                             AutoLeds_Blank(ref led_array);
                             return;
                         }
 
-                        if (Conversions.ToString(kdx[c_num]) == "1")
+                        if (kdx[c_num] == '1')
                             led_array[led_num] = true;
                         else
                             led_array[led_num] = false;
