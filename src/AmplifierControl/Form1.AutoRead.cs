@@ -618,7 +618,7 @@ namespace AmplifierControl {
                     default:
                         {
                             try {
-                                if (!ExitApp) Thread.Sleep(-1);
+                                if (!ExitApp) Thread.Sleep(Timeout.Infinite);
                             } catch (ThreadInterruptedException) {
                                 // the wake-up call
                             }

@@ -211,7 +211,7 @@ namespace AmplifierControl
 			AmpConnectui(false);
 			amp.Close();
 			ReturnCodes result = amp.Open(lbxAmpDevice.SelectedItem as string);
-			if (result != 0) {
+			if (result != ReturnCodes.S_ERROR) {
 				try {
 					AmplifierControl.Properties.Settings.Default.AmpBoardId = lbxAmpDevice.SelectedItem as string;
 				} catch {

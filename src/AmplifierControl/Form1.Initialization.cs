@@ -867,9 +867,9 @@ namespace AmplifierControl
 
         protected override void WndProc(ref Message m)
         {
-            if (m.Msg == 537)
+            if (m.Msg == WM_DEVICECHANGE)
             {
-                if (m.WParam == (IntPtr)7 || m.WParam == (IntPtr)DBT_DEVICEARRIVAL
+                if (m.WParam == (IntPtr)DBT_DEVNODES_CHANGED || m.WParam == (IntPtr)DBT_DEVICEARRIVAL
                     || m.WParam == (IntPtr)DBT_DEVICEREMOVEPENDING || m.WParam == (IntPtr)DBT_DEVICEREMOVECOMPLETE
                     || m.WParam == (IntPtr)DBT_CONFIGCHANGED)
                 {
