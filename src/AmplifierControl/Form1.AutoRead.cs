@@ -314,9 +314,6 @@ namespace AmplifierControl {
 
             var repaint = false;
             bool led;
-            var ledscol = new bool[9];
-            var ledscol2 = new bool[9];
-            var ledscol3 = new bool[7];
 
             string resp = amp.Query("DISP_LEDS?");
             if (resp.StartsWith("Error")) return false;
@@ -680,7 +677,7 @@ namespace AmplifierControl {
             litpixels = new Rectangle[4097];
             unlitpixels = new Rectangle[4097];
 
-            for (int i = 0, loopTo = pixels.Length - 1; i <= loopTo; i++) {
+            for (int i = 0; i < pixels.Length; i++) {
                 pixel_bits = pixels[i];
                 row = i >> 7;
                 y = row * 16; // 8 pixels * (2 by 2 pixel size)
@@ -761,12 +758,12 @@ namespace AmplifierControl {
             Graphics g = e.Graphics;
 
             g.SmoothingMode = SmoothingMode.AntiAlias;
-            using var MyFont = new Font("Arial", (float)20, FontStyle.Italic);
+            using var MyFont = new Font("Arial", 20, FontStyle.Italic);
 
-            g.DrawString(panelmanuf, MyFont, panelink.Brush, (float)(trim + edgecut), (float)(h - trim - edgecut));
+            g.DrawString(panelmanuf, MyFont, panelink.Brush, trim + edgecut, h - trim - edgecut);
 
             int panelmodelw = (int)g.MeasureString(panelmodel, MyFont, 300).Width;
-            g.DrawString(panelmodel, MyFont, panelink.Brush, (float)(w - panelmodelw - edgecut), (float)(h - trim - edgecut));
+            g.DrawString(panelmodel, MyFont, panelink.Brush, w - panelmodelw - edgecut, h - trim - edgecut);
 
             if (panelmanuf == "SYDELIN") {
                 g.DrawLine(panelink, trim + edgecut, trim, w - trim - edgecut, trim);
@@ -784,16 +781,11 @@ namespace AmplifierControl {
 
         private void FrontPanelLeds_Init()
         {
-            {
-                var withBlock = pbxAmpInterlock;
+            int offset = 1;
+            led_bound = new Rectangle(offset, offset, pbxAmpInterlock.Width - offset * 2, pbxAmpInterlock.Height - offset * 2);
 
-                int offset = 1;
-                led_bound = new Rectangle(offset, offset, withBlock.Width - offset * 2, withBlock.Height - offset * 2);
-
-                offset = 4;
-                led_bound1 = new Rectangle(offset, offset, withBlock.Width - offset * 2, withBlock.Height - offset * 2);
-
-            }
+            offset = 4;
+            led_bound1 = new Rectangle(offset, offset, pbxAmpInterlock.Width - offset * 2, pbxAmpInterlock.Height - offset * 2);
         }
 
         private void FrontPanelInterlock_Paint(object sender, PaintEventArgs e)
@@ -866,7 +858,7 @@ namespace AmplifierControl {
 
         private static void AutoLeds_Blank(ref bool[] led_array)
         {
-            for (int k = 0, loopTo = led_array.Length - 1; k <= loopTo; k++)
+            for (int k = 0; k < led_array.Length; k++)
                 led_array[k] = true;
         }
 

@@ -23,12 +23,12 @@ namespace AmplifierControl
 			Point DefaultLocation = new Point(AmplifierControl.Properties.Settings.Default.WindowX, AmplifierControl.Properties.Settings.Default.WindowY);
 			if (DefaultLocation.X < 0)
 			{
-				DefaultLocation.X = (int)((System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width - this.Width) / 2.0);
+				DefaultLocation.X = (System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width - this.Width) / 2;
 			}
 
 			if (DefaultLocation.Y < 0)
 			{
-				DefaultLocation.Y = (int)((System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height - this.Height) / 2.0);
+				DefaultLocation.Y = (System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height - this.Height) / 2;
 			}
 
 			Rectangle ScreenArea = Screen.GetWorkingArea(DefaultLocation);
@@ -481,9 +481,9 @@ namespace AmplifierControl
 		private void cbxAmpStartupState_CheckedChanged(System.Object sender, System.EventArgs e)
 		{
 			if (cbxAmpStartupState.Checked) {
-				amp.BootState = 1.ToString();
+				amp.BootState = "1";
 			} else {
-				amp.BootState = 0.ToString();
+				amp.BootState = "0";
 			}
 			Thread.Sleep(100);
 			if (Convert.ToDouble(amp.BootState) == 1) {
@@ -606,7 +606,7 @@ namespace AmplifierControl
 
 		private void tbxAmpManualCustom_KeyPress(System.Object sender, System.Windows.Forms.KeyPressEventArgs e)
 		{
-			if (Convert.ToString(e.KeyChar) == "\r")
+			if (e.KeyChar == '\r')
 			{
 				btnAmpManualCustom_Click(sender, e);
 			}
