@@ -107,7 +107,7 @@ namespace AmplifierControl {
                 } else if (c_out.GetType() == typeof(PictureBox)) {
                     // autoquery led array, update to match.
                     bool[] leds = (bool[])out_vars;
-                    AutoLeds_Update(ref resp, ref leds);
+                    AutoLeds_Update(resp, leds);
                     ((PictureBox)c_out).Invalidate();
                 }
 
@@ -824,7 +824,7 @@ namespace AmplifierControl {
             }
         }
 
-        private static void AutoLeds_Update(ref string resp, ref bool[] led_array)
+        private static void AutoLeds_Update(string resp, bool[] led_array)
         {
             try {
                 // 4 col * 8 row * 1 bit packed in a 20 char string
@@ -836,7 +836,7 @@ namespace AmplifierControl {
                         if (idx > 1 && jdx > 3)
                             break;
                         if (led_num >= led_array.Length) {
-                            AutoLeds_Blank(ref led_array);
+                            AutoLeds_Blank(led_array);
                             return;
                         }
 
@@ -851,12 +851,12 @@ namespace AmplifierControl {
                     c_num += 2;
                 }
             } catch (System.IndexOutOfRangeException) {
-                AutoLeds_Blank(ref led_array);
+                AutoLeds_Blank(led_array);
             }
 
         }
 
-        private static void AutoLeds_Blank(ref bool[] led_array)
+        private static void AutoLeds_Blank(bool[] led_array)
         {
             for (int k = 0; k < led_array.Length; k++)
                 led_array[k] = true;
