@@ -828,7 +828,7 @@ namespace AmplifierControl {
         {
             try {
                 // 4 col * 8 row * 1 bit packed in a 20 char string
-                char[] kdx = resp.ToCharArray();
+                char[] lights = resp.ToCharArray();
                 int c_num = 0;
                 int led_num = 0;
                 for (int idx = 0; idx <= 3; idx++) {
@@ -840,7 +840,7 @@ namespace AmplifierControl {
                             return;
                         }
 
-                        if (kdx[c_num] == '1')
+                        if (lights[c_num] == '1')
                             led_array[led_num] = true;
                         else
                             led_array[led_num] = false;
@@ -866,9 +866,9 @@ namespace AmplifierControl {
         {
             GraphicsState savestate = g.Save();
 
-            using var bob = new Matrix();
-            bob.RotateAt(rotation, new PointF(x, y), MatrixOrder.Append);
-            g.Transform = bob;
+            using var matrix = new Matrix();
+            matrix.RotateAt(rotation, new PointF(x, y), MatrixOrder.Append);
+            g.Transform = matrix;
 
             g.DrawString(text, font, paneltxtcol, x, y, paneltxtfmt);
             g.Restore(savestate);
@@ -935,7 +935,7 @@ namespace AmplifierControl {
             int height = pbxAmpStatusPicture.Height - 6;
             int width = pbxAmpStatusPicture.Width;
             Graphics g = e.Graphics;
-            using Font font9 = new Font("Arial", 10, FontStyle.Italic);
+            using Font labelFont = new Font("Arial", 10, FontStyle.Italic);
             using Font font = new Font("Arial", 6, FontStyle.Regular);
 
             e.Graphics.SmoothingMode = SmoothingMode.AntiAlias;
@@ -966,7 +966,7 @@ namespace AmplifierControl {
                     }
 
                     g.DrawRectangle(paneltxtpen, x, y, 20, height);
-                    DrawText(g, text, font9, x + 3, 40, 20, 40, 270);
+                    DrawText(g, text, labelFont, x + 3, 40, 20, 40, 270);
 
                     int led_lvl = 0;
                     if (led_current[led]) led_lvl += 2;

@@ -304,9 +304,9 @@ namespace AmplifierControl
 		{
 			tbxAmpResponse.Text = "";
 			Application.DoEvents();
-			string query = amp.Command(s);
-			if (query != "") {
-				tbxAmpResponse.Text = query;
+			string response = amp.Command(s);
+			if (response != "") {
+				tbxAmpResponse.Text = response;
 			}
 		}
 		
@@ -396,10 +396,10 @@ namespace AmplifierControl
 
 		private void AmpType(System.Object sender, System.EventArgs e)
 		{
-			String matype = amp.Type;
-			AmpShowQuery(matype);
+			String type = amp.Type;
+			AmpShowQuery(type);
 			try {
-				if (matype.Split(',')[1].Contains("GSI"))
+				if (type.Split(',')[1].Contains("GSI"))
 					ShowButtons(1);
 				else
 					ShowButtons(0);
@@ -669,7 +669,7 @@ namespace AmplifierControl
 
 		private void CalibrateTabSelected()
 		{
-			String matype = amp.Type;
+			String type = amp.Type;
 			System.Windows.Forms.Control[] StandardInputs = { 
 				nudAmpScaleFwd,
 				nudAmpScaleFwd2,
@@ -682,7 +682,7 @@ namespace AmplifierControl
 				btnAmpCalRead, 
 				btnAmpCalApply };
 			System.Windows.Forms.Control[] GsiInputs = { btnAmpGsiFLoc, btnAmpGsiFTrip, btnAmpGsiStatus, btnAmpGsiCurrent };
-			if (matype.Split(',').Length == 3 && matype.Split(',')[1].Contains("GSI")) {
+			if (type.Split(',').Length == 3 && type.Split(',')[1].Contains("GSI")) {
 				// GSI device
 				foreach (Control ctrl in StandardInputs)
 					ctrl.Visible = false;
@@ -784,9 +784,9 @@ namespace AmplifierControl
 
 		private void AmpUpdateEnter()
 		{
-			string tmp = "";
-			amp.Check(ref tmp);
-			if (!tmp.StartsWith("Error")) {
+			string errmsg = "";
+			amp.Check(ref errmsg);
+			if (!errmsg.StartsWith("Error")) {
 				amp.StartBootloader();
 			}
 			amp.Close();
