@@ -722,25 +722,25 @@ namespace AmplifierControl
 
 		private void btnAmpCalRead_Click(System.Object sender, System.EventArgs e)
 		{
-			float f1;
-			float f2;
-			float f3;
-			float f4;
-			int f5;
-			int f6;
-			int f7;
-			int f8;
-			if (float.TryParse(amp.ScaleFwd, out f1) && float.TryParse(amp.ScaleFwd2, out f2) && float.TryParse(amp.ScaleRef, out f3) && float.TryParse(amp.ScaleRef2, out f4) && int.TryParse(amp.OutputLimit, out f5) && int.TryParse(amp.TemperatureLimit, out f6) && int.TryParse(amp.CoolDownTime, out f7) && int.TryParse(amp.FanTemperature, out f8)) {
+			float scaleFwd;
+			float scaleFwd2;
+			float scaleRef;
+			float scaleRef2;
+			int outputLimit;
+			int tempLimit;
+			int coolTime;
+			int fanTemp;
+			if (float.TryParse(amp.ScaleFwd, out scaleFwd) && float.TryParse(amp.ScaleFwd2, out scaleFwd2) && float.TryParse(amp.ScaleRef, out scaleRef) && float.TryParse(amp.ScaleRef2, out scaleRef2) && int.TryParse(amp.OutputLimit, out outputLimit) && int.TryParse(amp.TemperatureLimit, out tempLimit) && int.TryParse(amp.CoolDownTime, out coolTime) && int.TryParse(amp.FanTemperature, out fanTemp)) {
 				try {
-					nudAmpCooltime.Value = f7;
-					nudAmpScaleFwd.Value = (decimal)f1;
-					nudAmpScaleFwd2.Value = (decimal)f2;
-					nudAmpScaleRef.Value = (decimal)f3;
-					nudAmpScaleRef2.Value = (decimal)f4;
-					nudAmpOutputLimit.Value = f5;
-					nudAmpTempLimit.Value = f6;
-					nudAmpCooltime.Value = f7;
-					nudAmpFanTemp.Value = f8;
+					nudAmpCooltime.Value = coolTime;
+					nudAmpScaleFwd.Value = (decimal)scaleFwd;
+					nudAmpScaleFwd2.Value = (decimal)scaleFwd2;
+					nudAmpScaleRef.Value = (decimal)scaleRef;
+					nudAmpScaleRef2.Value = (decimal)scaleRef2;
+					nudAmpOutputLimit.Value = outputLimit;
+					nudAmpTempLimit.Value = tempLimit;
+					nudAmpCooltime.Value = coolTime;
+					nudAmpFanTemp.Value = fanTemp;
 				} catch (Exception ex) {
 					tbxAmpCalibrateResponse.Text = ex.Message;
 				}
