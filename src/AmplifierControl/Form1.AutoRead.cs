@@ -933,7 +933,6 @@ namespace AmplifierControl {
             int row, offset;
             int y = 5;
             int height = pbxAmpStatusPicture.Height - 6;
-            int width = pbxAmpStatusPicture.Width;
             Graphics g = e.Graphics;
             using Font labelFont = new Font("Arial", 10, FontStyle.Italic);
             using Font font = new Font("Arial", 6, FontStyle.Regular);
