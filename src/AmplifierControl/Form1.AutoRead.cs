@@ -107,7 +107,7 @@ namespace AmplifierControl {
                 } else if (c_out.GetType() == typeof(PictureBox)) {
                     // autoquery led array, update to match.
                     bool[] leds = (bool[])out_vars;
-                    AutoLeds_Update(ref resp, ref leds);
+                    AutoLeds_Update(resp, leds);
                     ((PictureBox)c_out).Invalidate();
                 }
 
@@ -238,13 +238,13 @@ namespace AmplifierControl {
                 lblAmpPower.Text = "Power";
                 lblAmpReflected.Text = "Reflected";
                 p = pbxAmpButton.Location;
-                p.Y = Conversions.ToInteger(ButtonHeight_Default);
+                p.Y = ButtonHeight_Default;
                 pbxAmpButton.Location = p;
             } else if (type == 2) {
                 lblAmpPower.Text = "F Total";
                 lblAmpReflected.Text = "F Latched";
                 p = pbxAmpButton.Location;
-                p.Y = Conversions.ToInteger(Operators.AddObject(ButtonHeight_Default, 45));
+                p.Y = ButtonHeight_Default + 45;
                 pbxAmpButton.Location = p;
             }
 
@@ -314,9 +314,6 @@ namespace AmplifierControl {
 
             var repaint = false;
             bool led;
-            var ledscol = new bool[9];
-            var ledscol2 = new bool[9];
-            var ledscol3 = new bool[7];
 
             string resp = amp.Query("DISP_LEDS?");
             if (resp.StartsWith("Error")) return false;
@@ -329,26 +326,26 @@ namespace AmplifierControl {
                 var col3 = Conversions.ToInteger(ledarr[2]);
 
                 for (int idx = 0; idx <= 7; idx++) {
-                    led = Conversions.ToBoolean(col1 >> idx & 1);
+                    led = (col1 >> idx & 1) != 0;
                     if (AutoReadAmpGsiLedsCol1[idx] != led) repaint = true;
                     AutoReadAmpGsiLedsCol1[idx] = led;
                 }
 
                 for (int idx = 0; idx <= 7; idx++) {
-                    led = Conversions.ToBoolean(col2 >> idx & 1);
+                    led = (col2 >> idx & 1) != 0;
                     if (idx == 7) {
                         if (AutoReadAmpGsiLedsCol1[8] != led) repaint = true;
                         AutoReadAmpGsiLedsCol1[8] = led;
                         continue;
                     }
-                    if (idx >= 0 & idx <= 6) {
+                    if (idx >= 0 && idx <= 6) {
                         if (AutoReadAmpGsiLedsCol2[6 - idx] != led) repaint = true;
                         AutoReadAmpGsiLedsCol2[6 - idx] = led;
-                    };
+                    }
                 }
 
                 for (int idx = 0; idx <= 7; idx++) {
-                    led = Conversions.ToBoolean(col3 >> idx & 1);
+                    led = (col3 >> idx & 1) != 0;
                     switch (idx) {
                         case 0:
                             if (AutoReadAmpGsiLedsCol3[1] != led) repaint = true;
@@ -563,7 +560,7 @@ namespace AmplifierControl {
 
                 // check there are 4 elements
                 if (manufarr.Length == 4) {
-                    if (panelmanuf != manufarr[0] | panelmodel != manufarr[1]) {
+                    if (panelmanuf != manufarr[0] || panelmodel != manufarr[1]) {
                         panelmanuf = manufarr[0];
                         panelmodel = manufarr[1];
                         tabAmpPanel.Invalidate();
@@ -573,7 +570,7 @@ namespace AmplifierControl {
                     panelmodel = "Model";
                 }
             } else {
-                if (!String.IsNullOrEmpty(panelmanuf) | !String.IsNullOrEmpty(panelmodel)) {
+                if (!String.IsNullOrEmpty(panelmanuf) || !String.IsNullOrEmpty(panelmodel)) {
                     panelmanuf = "";
                     panelmodel = "";
                     tabAmpPanel.Invalidate();
@@ -618,7 +615,7 @@ namespace AmplifierControl {
                     default:
                         {
                             try {
-                                if (!ExitApp) Thread.Sleep(-1);
+                                if (!ExitApp) Thread.Sleep(Timeout.Infinite);
                             } catch (ThreadInterruptedException) {
                                 // the wake-up call
                             }
@@ -655,7 +652,7 @@ namespace AmplifierControl {
 
         private void tmrStatus_Tick(object sender, EventArgs e)
         {
-            tbxAmpStatus.Text = Conversions.ToString(amp.Status());
+            tbxAmpStatus.Text = (string)amp.Status();
         }
 
         private void FrontPanelDisplay_Paint(object sender, PaintEventArgs e)
@@ -680,13 +677,13 @@ namespace AmplifierControl {
             litpixels = new Rectangle[4097];
             unlitpixels = new Rectangle[4097];
 
-            for (int i = 0, loopTo = pixels.Length - 1; i <= loopTo; i++) {
+            for (int i = 0; i < pixels.Length; i++) {
                 pixel_bits = pixels[i];
                 row = i >> 7;
                 y = row * 16; // 8 pixels * (2 by 2 pixel size)
                 x = i % 128 * 2;
                 for (int j = 0; j <= 7; j++) {
-                    if (Conversions.ToBoolean(pixel_bits & 1)) {
+                    if ((pixel_bits & 1) != 0) {
                         litpixels[lit_idx] = new Rectangle(x, y, 2, 2);
                         lit_idx++;
                     } else {
@@ -761,12 +758,12 @@ namespace AmplifierControl {
             Graphics g = e.Graphics;
 
             g.SmoothingMode = SmoothingMode.AntiAlias;
-            using var MyFont = new Font("Arial", (float)20, FontStyle.Italic);
+            using var MyFont = new Font("Arial", 20, FontStyle.Italic);
 
-            g.DrawString(panelmanuf, MyFont, panelink.Brush, (float)(trim + edgecut), (float)(h - trim - edgecut));
+            g.DrawString(panelmanuf, MyFont, panelink.Brush, trim + edgecut, h - trim - edgecut);
 
             int panelmodelw = (int)g.MeasureString(panelmodel, MyFont, 300).Width;
-            g.DrawString(panelmodel, MyFont, panelink.Brush, (float)(w - panelmodelw - edgecut), (float)(h - trim - edgecut));
+            g.DrawString(panelmodel, MyFont, panelink.Brush, w - panelmodelw - edgecut, h - trim - edgecut);
 
             if (panelmanuf == "SYDELIN") {
                 g.DrawLine(panelink, trim + edgecut, trim, w - trim - edgecut, trim);
@@ -784,16 +781,11 @@ namespace AmplifierControl {
 
         private void FrontPanelLeds_Init()
         {
-            {
-                var withBlock = pbxAmpInterlock;
+            int offset = 1;
+            led_bound = new Rectangle(offset, offset, pbxAmpInterlock.Width - offset * 2, pbxAmpInterlock.Height - offset * 2);
 
-                int offset = 1;
-                led_bound = new Rectangle(offset, offset, withBlock.Width - offset * 2, withBlock.Height - offset * 2);
-
-                offset = 4;
-                led_bound1 = new Rectangle(offset, offset, withBlock.Width - offset * 2, withBlock.Height - offset * 2);
-
-            }
+            offset = 4;
+            led_bound1 = new Rectangle(offset, offset, pbxAmpInterlock.Width - offset * 2, pbxAmpInterlock.Height - offset * 2);
         }
 
         private void FrontPanelInterlock_Paint(object sender, PaintEventArgs e)
@@ -832,23 +824,23 @@ namespace AmplifierControl {
             }
         }
 
-        private static void AutoLeds_Update(ref string resp, ref bool[] led_array)
+        private static void AutoLeds_Update(string resp, bool[] led_array)
         {
             try {
                 // 4 col * 8 row * 1 bit packed in a 20 char string
-                char[] kdx = resp.ToCharArray();
+                char[] lights = resp.ToCharArray();
                 int c_num = 0;
                 int led_num = 0;
                 for (int idx = 0; idx <= 3; idx++) {
                     for (int jdx = 0; jdx <= 8; jdx++) {
-                        if (idx > 1 & jdx > 3)
+                        if (idx > 1 && jdx > 3)
                             break;
                         if (led_num >= led_array.Length) {
-                            AutoLeds_Blank(ref led_array);
+                            AutoLeds_Blank(led_array);
                             return;
                         }
 
-                        if (Conversions.ToString(kdx[c_num]) == "1")
+                        if (lights[c_num] == '1')
                             led_array[led_num] = true;
                         else
                             led_array[led_num] = false;
@@ -859,14 +851,14 @@ namespace AmplifierControl {
                     c_num += 2;
                 }
             } catch (System.IndexOutOfRangeException) {
-                AutoLeds_Blank(ref led_array);
+                AutoLeds_Blank(led_array);
             }
 
         }
 
-        private static void AutoLeds_Blank(ref bool[] led_array)
+        private static void AutoLeds_Blank(bool[] led_array)
         {
-            for (int k = 0, loopTo = led_array.Length - 1; k <= loopTo; k++)
+            for (int k = 0; k < led_array.Length; k++)
                 led_array[k] = true;
         }
 
@@ -874,9 +866,9 @@ namespace AmplifierControl {
         {
             GraphicsState savestate = g.Save();
 
-            using var bob = new Matrix();
-            bob.RotateAt(rotation, new PointF(x, y), MatrixOrder.Append);
-            g.Transform = bob;
+            using var matrix = new Matrix();
+            matrix.RotateAt(rotation, new PointF(x, y), MatrixOrder.Append);
+            g.Transform = matrix;
 
             g.DrawString(text, font, paneltxtcol, x, y, paneltxtfmt);
             g.Restore(savestate);
@@ -941,9 +933,8 @@ namespace AmplifierControl {
             int row, offset;
             int y = 5;
             int height = pbxAmpStatusPicture.Height - 6;
-            int width = pbxAmpStatusPicture.Width;
             Graphics g = e.Graphics;
-            using Font font9 = new Font("Arial", 10, FontStyle.Italic);
+            using Font labelFont = new Font("Arial", 10, FontStyle.Italic);
             using Font font = new Font("Arial", 6, FontStyle.Regular);
 
             e.Graphics.SmoothingMode = SmoothingMode.AntiAlias;
@@ -974,7 +965,7 @@ namespace AmplifierControl {
                     }
 
                     g.DrawRectangle(paneltxtpen, x, y, 20, height);
-                    DrawText(g, text, font9, x + 3, 40, 20, 40, 270);
+                    DrawText(g, text, labelFont, x + 3, 40, 20, 40, 270);
 
                     int led_lvl = 0;
                     if (led_current[led]) led_lvl += 2;

@@ -23,12 +23,12 @@ namespace AmplifierControl
 			Point DefaultLocation = new Point(AmplifierControl.Properties.Settings.Default.WindowX, AmplifierControl.Properties.Settings.Default.WindowY);
 			if (DefaultLocation.X < 0)
 			{
-				DefaultLocation.X = (int)((System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width - this.Width) / 2.0);
+				DefaultLocation.X = (System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width - this.Width) / 2;
 			}
 
 			if (DefaultLocation.Y < 0)
 			{
-				DefaultLocation.Y = (int)((System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height - this.Height) / 2.0);
+				DefaultLocation.Y = (System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height - this.Height) / 2;
 			}
 
 			Rectangle ScreenArea = Screen.GetWorkingArea(DefaultLocation);
@@ -211,7 +211,7 @@ namespace AmplifierControl
 			AmpConnectui(false);
 			amp.Close();
 			ReturnCodes result = amp.Open(lbxAmpDevice.SelectedItem as string);
-			if (result != 0) {
+			if (result != ReturnCodes.S_ERROR) {
 				try {
 					AmplifierControl.Properties.Settings.Default.AmpBoardId = lbxAmpDevice.SelectedItem as string;
 				} catch {
@@ -304,9 +304,9 @@ namespace AmplifierControl
 		{
 			tbxAmpResponse.Text = "";
 			Application.DoEvents();
-			string query = amp.Command(s);
-			if (query != "") {
-				tbxAmpResponse.Text = query;
+			string response = amp.Command(s);
+			if (response != "") {
+				tbxAmpResponse.Text = response;
 			}
 		}
 		
@@ -396,10 +396,10 @@ namespace AmplifierControl
 
 		private void AmpType(System.Object sender, System.EventArgs e)
 		{
-			String matype = amp.Type;
-			AmpShowQuery(matype);
+			String type = amp.Type;
+			AmpShowQuery(type);
 			try {
-				if (matype.Split(',')[1].Contains("GSI"))
+				if (type.Split(',')[1].Contains("GSI"))
 					ShowButtons(1);
 				else
 					ShowButtons(0);
@@ -481,9 +481,9 @@ namespace AmplifierControl
 		private void cbxAmpStartupState_CheckedChanged(System.Object sender, System.EventArgs e)
 		{
 			if (cbxAmpStartupState.Checked) {
-				amp.BootState = 1.ToString();
+				amp.BootState = "1";
 			} else {
-				amp.BootState = 0.ToString();
+				amp.BootState = "0";
 			}
 			Thread.Sleep(100);
 			if (Convert.ToDouble(amp.BootState) == 1) {
@@ -606,7 +606,7 @@ namespace AmplifierControl
 
 		private void tbxAmpManualCustom_KeyPress(System.Object sender, System.Windows.Forms.KeyPressEventArgs e)
 		{
-			if (Convert.ToString(e.KeyChar) == "\r")
+			if (e.KeyChar == '\r')
 			{
 				btnAmpManualCustom_Click(sender, e);
 			}
@@ -669,7 +669,7 @@ namespace AmplifierControl
 
 		private void CalibrateTabSelected()
 		{
-			String matype = amp.Type;
+			String type = amp.Type;
 			System.Windows.Forms.Control[] StandardInputs = { 
 				nudAmpScaleFwd,
 				nudAmpScaleFwd2,
@@ -682,7 +682,7 @@ namespace AmplifierControl
 				btnAmpCalRead, 
 				btnAmpCalApply };
 			System.Windows.Forms.Control[] GsiInputs = { btnAmpGsiFLoc, btnAmpGsiFTrip, btnAmpGsiStatus, btnAmpGsiCurrent };
-			if (matype.Split(',').Length == 3 && matype.Split(',')[1].Contains("GSI")) {
+			if (type.Split(',').Length == 3 && type.Split(',')[1].Contains("GSI")) {
 				// GSI device
 				foreach (Control ctrl in StandardInputs)
 					ctrl.Visible = false;
@@ -722,25 +722,25 @@ namespace AmplifierControl
 
 		private void btnAmpCalRead_Click(System.Object sender, System.EventArgs e)
 		{
-			float f1;
-			float f2;
-			float f3;
-			float f4;
-			int f5;
-			int f6;
-			int f7;
-			int f8;
-			if (float.TryParse(amp.ScaleFwd, out f1) && float.TryParse(amp.ScaleFwd2, out f2) && float.TryParse(amp.ScaleRef, out f3) && float.TryParse(amp.ScaleRef2, out f4) && int.TryParse(amp.OutputLimit, out f5) && int.TryParse(amp.TemperatureLimit, out f6) && int.TryParse(amp.CoolDownTime, out f7) && int.TryParse(amp.FanTemperature, out f8)) {
+			float scaleFwd;
+			float scaleFwd2;
+			float scaleRef;
+			float scaleRef2;
+			int outputLimit;
+			int tempLimit;
+			int coolTime;
+			int fanTemp;
+			if (float.TryParse(amp.ScaleFwd, out scaleFwd) && float.TryParse(amp.ScaleFwd2, out scaleFwd2) && float.TryParse(amp.ScaleRef, out scaleRef) && float.TryParse(amp.ScaleRef2, out scaleRef2) && int.TryParse(amp.OutputLimit, out outputLimit) && int.TryParse(amp.TemperatureLimit, out tempLimit) && int.TryParse(amp.CoolDownTime, out coolTime) && int.TryParse(amp.FanTemperature, out fanTemp)) {
 				try {
-					nudAmpCooltime.Value = f7;
-					nudAmpScaleFwd.Value = (decimal)f1;
-					nudAmpScaleFwd2.Value = (decimal)f2;
-					nudAmpScaleRef.Value = (decimal)f3;
-					nudAmpScaleRef2.Value = (decimal)f4;
-					nudAmpOutputLimit.Value = f5;
-					nudAmpTempLimit.Value = f6;
-					nudAmpCooltime.Value = f7;
-					nudAmpFanTemp.Value = f8;
+					nudAmpCooltime.Value = coolTime;
+					nudAmpScaleFwd.Value = (decimal)scaleFwd;
+					nudAmpScaleFwd2.Value = (decimal)scaleFwd2;
+					nudAmpScaleRef.Value = (decimal)scaleRef;
+					nudAmpScaleRef2.Value = (decimal)scaleRef2;
+					nudAmpOutputLimit.Value = outputLimit;
+					nudAmpTempLimit.Value = tempLimit;
+					nudAmpCooltime.Value = coolTime;
+					nudAmpFanTemp.Value = fanTemp;
 				} catch (Exception ex) {
 					tbxAmpCalibrateResponse.Text = ex.Message;
 				}
@@ -784,9 +784,9 @@ namespace AmplifierControl
 
 		private void AmpUpdateEnter()
 		{
-			string tmp = "";
-			amp.Check(ref tmp);
-			if (!tmp.StartsWith("Error")) {
+			string errmsg = "";
+			amp.Check(ref errmsg);
+			if (!errmsg.StartsWith("Error")) {
 				amp.StartBootloader();
 			}
 			amp.Close();
