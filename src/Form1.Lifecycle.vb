@@ -5,18 +5,18 @@ Imports System.String
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-#Region "Disable Close"
+#Region "Device change"
     ''' <summary>
     ''' 537 is WM_DEVICECHANGE; the listed WParam values are device-change events, including arrival
     ''' and removal, so the adaptor list is rebuilt when hardware is plugged in or pulled out.
     ''' </summary>
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-        If ((m.Msg = 537) _
-                    AndAlso ((m.WParam = 7) _
-                    Or (m.WParam = 32768) _
-                    Or (m.WParam = 32771) _
-                    Or (m.WParam = 32772) _
-                    Or (m.WParam = 24))) Then
+        If ((m.Msg = WM_DEVICECHANGE) _
+                    AndAlso ((m.WParam = DBT_DEVNODES_CHANGED) _
+                    Or (m.WParam = DBT_DEVICEARRIVAL) _
+                    Or (m.WParam = DBT_DEVICEREMOVEPENDING) _
+                    Or (m.WParam = DBT_DEVICEREMOVECOMPLETE) _
+                    Or (m.WParam = DBT_CONFIGCHANGED))) Then
             UpdateAdaptors()
         End If
 
@@ -24,7 +24,7 @@ Partial Public Class Form1
         ' keep working.
         MyBase.WndProc(m)
     End Sub
-#End Region ' Disable Close
+#End Region ' Device change
 
 #Region "FormLoad"
 
