@@ -87,15 +87,15 @@ Partial Public Class Form1
     Private Sub UpdateAdaptors() Handles btnAmpScan.Click, btnSigScan.Click, btnMeterScan.Click
         Dim valid As Boolean = True
         Dim Count As Integer = 0
-        Dim checkBaseLoad As String()
+        Dim devices As String()
 
         lbxAmpDevice.Items.Clear()
         lbxSigDevice.Items.Clear()
         lbxMeterDevice.Items.Clear()
 
-        checkBaseLoad = amp.Enumerate.ToArray()
-        If checkBaseLoad IsNot Nothing Then
-            For Each resource As String In checkBaseLoad
+        devices = amp.Enumerate.ToArray()
+        If devices IsNot Nothing Then
+            For Each resource As String In devices
                 ' Null entries from the enumeration are skipped.
                 If resource IsNot Nothing Then
                     lbxAmpDevice.Items.Add(resource)
