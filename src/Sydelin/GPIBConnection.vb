@@ -12,7 +12,7 @@ Public Class GPIBConnection
     ''' takes it. It must stay a field and never be copied to a local, because SpinLock is a
     ''' structure.
     ''' </summary>
-    Shared GpibAccess As Threading.SpinLock
+    Shared GPIBAccess As Threading.SpinLock
     Dim GpibBoardIndex As Integer
     Dim PollFlags As SerialPollFlags
 
@@ -212,7 +212,7 @@ Public Class GPIBConnection
         Dim names() As String = device.Split(".")
         ' Name format is GPIB.adaptor[.address], and names(1) is the adaptor index. A name with no
         ' "." or a non-numeric part throws here, before the Try.
-        Dim addr As Integer = Convert.ToInt32(names(1))
+        Dim boardIndex As Integer = Convert.ToInt32(names(1))
 
         Dim lockflag As Boolean = False
         Debug("Open")
@@ -224,7 +224,7 @@ Public Class GPIBConnection
                 Debug("Open: lock failed")
                 Return ReturnCodes.S_ERROR
             End If
-            If tryAdaptor(adaptorIndex:=addr) = True Then
+            If tryAdaptor(adaptorIndex:=boardIndex) = True Then
                 'connected to GPIB board.  Try device list.
                 If names.Length = 3 Then
                     'we have a single device name
@@ -293,7 +293,7 @@ Public Class GPIBConnection
     'device status with Check(), then sends a message to it and waits
     'for the response.
     Public Function Query(ByVal str As String) As String Implements Connection.Query
-        Dim error_message As String = New String("")
+        Dim error_message As String = ""
         Dim lockflag As Boolean = False
         Dim reply As String = ""
 
@@ -498,7 +498,7 @@ Public Class GPIBConnection
             End If
 
             'get status from adaptor
-            Dim stat As Int32 = CType(CInt(GpibBoard.GetCurrentStatus()), Int32)
+            Dim stat As Int32 = CInt(GpibBoard.GetCurrentStatus())
             GPIBAccess.Exit()
 
             'decode
@@ -779,10 +779,10 @@ Public Class GPIBConnection
                     Dim cond As Integer = Integer.Parse(message)
                     ' The low byte is reported as channel 1 and everything above bit 7 as channel
                     ' 2, e.g. ques = 515 (&H203) gives 3 and 2.
-                    Dim temp As Integer = ques And &HFF
-                    Dim temp2 As Integer = ques >> 8
-                    error_message = error_message + "Ques. Status Volt Ch1 = " + temp.ToString() + vbCrLf
-                    error_message = error_message + "Ques. Status Volt Ch2 = " + temp2.ToString() + vbCrLf
+                    Dim ch1 As Integer = ques And &HFF
+                    Dim ch2 As Integer = ques >> 8
+                    error_message = error_message + "Ques. Status Volt Ch1 = " + ch1.ToString() + vbCrLf
+                    error_message = error_message + "Ques. Status Volt Ch2 = " + ch2.ToString() + vbCrLf
                     ' + binds tighter than And, so this tests cond And 14.
                     If (cond And 2 + 4 + 8) <> 0 Then error_message = error_message + "Measured value ch1 invalid" + vbCrLf
                 End If
