@@ -158,7 +158,7 @@ Public Class USBConnection
             Dim interfacedata As New SP_DEVICE_INTERFACE_DATA()
             Dim requiredsize As UInteger
 
-            Dim manufacturer_name As String = "Vid_282e&Pid_0001"
+            Dim idToFind As String = "Vid_282e&Pid_0001"
 
             Dim hwid As String
 
@@ -186,7 +186,7 @@ Public Class USBConnection
                     success = False
                     Return success
 
-                ElseIf (CType(Marshal.GetLastWin32Error(), UInteger)) = USBConnection.ERROR_NO_MORE_ITEMS Then
+                ElseIf (CType(Marshal.GetLastWin32Error(), UInteger)) = ERROR_NO_MORE_ITEMS Then
                     NativeMethods.SetupDiDestroyDeviceInfoList(mDeviceInfoSet)
                     success = False
                     Return success
@@ -205,7 +205,7 @@ Public Class USBConnection
                     If Not (NativeMethods.SetupDiGetDeviceRegistryProperty(mDeviceInfoSet, devInfoData, SPDRP_HARDWAREID, regtype, ptrbuf, buffersize, requiredsize)) Then
                         ' A device whose hardware ID cannot be read is skipped.
                         Marshal.FreeHGlobal(ptrbuf)
-                        memberindex += CType(1, UInteger)
+                        memberindex += 1UI
                         Continue Do
                     Else
                         count = CType(Marshal.GetLastWin32Error(), UInteger)
@@ -217,14 +217,14 @@ Public Class USBConnection
 
                         ' Both sides are lowercased so the substring match ignores case.
                         hwid = hwid.ToLowerInvariant()
-                        manufacturer_name = manufacturer_name.ToLowerInvariant()
+                        idToFind = idToFind.ToLowerInvariant()
 
-                        If hwid.Contains(manufacturer_name) Then
+                        If hwid.Contains(idToFind) Then
                             'we found a new device
                             GoTo founddevice
                         End If
-                        memberindex += CType(1, UInteger)
-                        i += CType(1, UInteger)
+                        memberindex += 1UI
+                        i += 1UI
 
                         ' Stops the search after 10,000,000 entries.
                         If Not i = 10000000 Then
@@ -266,7 +266,7 @@ founddevice:
                 If (ok) Then
                     ' Get the device path
                     Dim pdevicePathName As IntPtr = New IntPtr(ptrdetailedInterfaceData.ToInt64 + 4)
-                    Me.DevicePath = CType(Marshal.PtrToStringUni(pdevicePathName), String)
+                    Me.DevicePath = Marshal.PtrToStringUni(pdevicePathName)
 
                     NativeMethods.SetupDiDestroyDeviceInfoList(mDeviceInfoSet)
                     Marshal.FreeHGlobal(ptrdetailedInterfaceData)
@@ -307,8 +307,8 @@ founddevice:
     ''' search.
     ''' </summary>
     Public Function Open(deviceName As String) As Sydelin.ReturnCodes Implements Connection.Open
-        Dim s As UInt32
-        Dim h As UInt32
+        Dim writeError As UInt32
+        Dim readError As UInt32
 
         If threadlock.Wait(threadtimeout) = False Then Return ReturnCodes.S_ERROR
 
@@ -325,7 +325,7 @@ founddevice:
                                                                             OPEN_EXISTING, _
                                                                             FILE_FLAG_OVERLAPPED, _
                                                                             IntPtr.Zero)
-            s = CType(Marshal.GetLastWin32Error(), UInteger)
+            writeError = CType(Marshal.GetLastWin32Error(), UInteger)
 
             Me.ReadHandleToUSBDevice = NativeMethods.CreateFile(Me.DevicePath, _
                                                                             GENERIC_READ, _
@@ -334,18 +334,18 @@ founddevice:
                                                                             OPEN_EXISTING, _
                                                                             FILE_FLAG_OVERLAPPED, _
                                                                             IntPtr.Zero)
-            h = CType(Marshal.GetLastWin32Error(), UInteger)
+            readError = CType(Marshal.GetLastWin32Error(), UInteger)
 
             ' Both CreateFile calls must leave error 0. Otherwise the handle that did open is
             ' closed, and AttachedButBroken records the partial failure.
-            If (s = 0 And h = 0) Then
+            If (writeError = 0 And readError = 0) Then
                 AttachedState = True
                 AttachedButBroken = False
             Else
                 AttachedState = False
                 AttachedButBroken = True
-                If s = 0 Then WriteHandleToUSBDevice.Close()
-                If h = 0 Then ReadHandleToUSBDevice.Close()
+                If writeError = 0 Then WriteHandleToUSBDevice.Close()
+                If readError = 0 Then ReadHandleToUSBDevice.Close()
             End If
         Else
             ' The device has gone, so handles from an earlier successful Open are closed.
@@ -508,7 +508,7 @@ founddevice:
         Dim status As Boolean
         ' Zeroing InternalHigh first means a byte count left by an earlier I/O is not mistaken for
         ' this one.
-        noverlapped(0).InternalHigh = CType(0, IntPtr)
+        noverlapped(0).InternalHigh = IntPtr.Zero
         ' Reads that complete at once are stale packets queued before this exchange and are
         ' discarded. The first read that pends is cancelled, so no read is left writing into
         ' pINBuffer when the next Write starts.
@@ -528,14 +528,14 @@ founddevice:
         Dim count As UInteger
 
         Try
-            noverlapped(0).InternalHigh = CType(0, IntPtr)
+            noverlapped(0).InternalHigh = IntPtr.Zero
 
             If (NativeMethods.ReadFile(ReadHandleToUSBDevice, pINBuffer, MAX_PKT_LENGTH, count, noverlapped(0))) Then
                 ' We were lucky a packet was received before we tried to read it
             Else
                 ' status was false because a packet has not been received yet, nothing has gone wrong
 
-                If Marshal.GetLastWin32Error = USBConnection.ERROR_IO_PENDING Then
+                If Marshal.GetLastWin32Error = ERROR_IO_PENDING Then
                     'try getting the wait handle
 
                     If (Me.iocomplete.WaitOne(1000)) Then
@@ -566,17 +566,17 @@ founddevice:
             If (Not (MAX_PKT_LENGTH = count)) Then
                 Return False
             Else
-                resp.protocol_version = CType(InBuffer(1), Byte)
-                resp.sequence_number = CType(InBuffer(2), UInt16) Or CType(CType(InBuffer(3), UInt16) << 8, UInt16)
-                resp.response_length = CType(InBuffer(4), Byte)
-                resp.response_checksum = CType(InBuffer(5), UInt16) Or CType(CType(InBuffer(6), UInt16) << 8, UInt16)
+                resp.protocol_version = InBuffer(1)
+                resp.sequence_number = CType(InBuffer(2), UInt16) Or (CType(InBuffer(3), UInt16) << 8)
+                resp.response_length = InBuffer(4)
+                resp.response_checksum = CType(InBuffer(5), UInt16) Or (CType(InBuffer(6), UInt16) << 8)
 
                 Dim checksum As Integer = 0
 
                 ' An oversized length field makes this loop or GetString go past InBuffer and
                 ' throw, and the Catch then returns False.
                 For i As Integer = 0 To resp.response_length - 1
-                    checksum += CType(InBuffer(7 + i), Integer)
+                    checksum += InBuffer(7 + i)
                 Next i
 
                 ' str is set before validation, so on a False return it may hold the text of a
@@ -618,7 +618,7 @@ founddevice:
 
         Dim count As Integer = 0
 
-        Dim received As String = New String("")
+        Dim received As String = ""
         Dim ok As Boolean
 
         ' Each attempt flushes, resends with a new sequence number, and waits up to 1 s. There are
