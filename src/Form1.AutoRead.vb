@@ -225,9 +225,6 @@ Partial Public Class Form1
     Private Sub AutoReadAmpGsi()
         AutoReadSetControls(2)
         Dim refresh As Boolean = False
-        Dim col1(0 To 8) As Boolean
-        Dim col2(0 To 8) As Boolean
-        Dim col3(0 To 6) As Boolean
         Dim ledval As Boolean
         Dim tokens() As String
         Dim t1 As Int32
